@@ -19,6 +19,25 @@ Namespace BlockPlotter
         End Sub
 
         ''' <summary>
+        ''' Lists the plot devices and style sheets, then selects the saved choices; selecting
+        ''' raises the handlers that list the paper sizes and save the settings.
+        ''' </summary>
+        Private Sub FrmBlockPlotter_Load(sender As Object, e As EventArgs)
+            For Each name As String In PlotSettingsValidator.Current.GetPlotDeviceList()
+                CboPrinters.Items.Add(name)
+            Next
+            For Each name As String In PlotSettingsValidator.Current.GetPlotStyleSheetList()
+                CboPlotStyles.Items.Add(name)
+            Next
+            ' Checking a box runs its handler, which saves both boxes, so PS is read first.
+            Dim ps As Boolean = My.Settings.PS
+            ChkMS.Checked = My.Settings.MS
+            ChkPS.Checked = ps
+            CboPrinters.Text = My.Settings.PlotterName
+            CboPlotStyles.Text = My.Settings.PlotStyle
+        End Sub
+
+        ''' <summary>
         ''' Returns the folder two levels above the add-in assembly, e.g.
         ''' C:\Tools\BlockPlotter\bin\BlockPlotter.dll gives C:\Tools\BlockPlotter. Config\*.xml,
         ''' Erasers.txt and DWGEXPORT.exe are all resolved against it. The Config folder must
@@ -83,7 +102,7 @@ Namespace BlockPlotter
                         End If
                         For Each sFile In AllFiles
                             ' Drawings whose file names contain the marker are listed separately.
-                            Dim result As String = sFile.Substring(0, sFile.LastIndexOf("\"))
+                            Dim result As String = sFile.Substring(0, sFile.LastIndexOf(IO.Path.DirectorySeparatorChar))
                             Dim FILEOUT As String = sFile.Replace(sFile, result)
                             ' For example, C:\Jobs\A\X_DG_TITLE_BLOCK.dwg becomes
                             ' None\X_DG_TITLE_BLOCKNone, so only the file name, not the folder
@@ -1052,7 +1071,7 @@ outofhere:
         ''' when a check fails.
         ''' </summary>
         Public Sub Print()
-            Dim appl As JTB_World.License = BlockPlotting.LicenseManager.ActiveLicense
+            Dim appl As FENROTOR_World.License = BlockPlotting.LicenseManager.ActiveLicense
             Dim warnMsg As Boolean = False
             Dim p As Integer = 0
             If appl.CheckLicenseOrTrial(warnMsg, p, False) = "success!" Then

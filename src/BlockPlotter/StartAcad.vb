@@ -5,6 +5,17 @@ Imports Localization
 
 Namespace BlockPlotter
 Public Class StartAcad
+    Implements IExtensionApplication
+
+    ''' <summary>
+    ''' AutoCAD calls this when it loads the add-in.
+    ''' </summary>
+    Public Sub Initialize() Implements IExtensionApplication.Initialize
+        BlockPlotting.LicenseManager.Run()
+    End Sub
+
+    Public Sub Terminate() Implements IExtensionApplication.Terminate
+    End Sub
 
     ''' <summary>
     ''' Check current CAD Version compared to value given maxversion

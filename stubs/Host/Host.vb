@@ -1,0 +1,49 @@
+' Stand-in for the AutoCAD host program. It does AutoCAD's part for an add-in: loads the DLL,
+' calls Initialize on its IExtensionApplication types, runs each named command, and keeps the
+' window loop going while a form is open. Plotters/ and Plot Styles/ beside it hold the sample
+' devices and style sheets.
+Imports Autodesk.AutoCAD.Runtime
+
+Public Module Host
+    Public Sub Main(ByVal args As String())
+        If args.Length = 0 Then
+            Console.WriteLine("Usage: acad.exe <add-in dll> [COMMAND ...]")
+            Return
+        End If
+        Dim addIn = Assembly.LoadFrom(args(0))
+        Dim applications = addIn.GetTypes().
+            Where(Function(t) GetType(IExtensionApplication).IsAssignableFrom(t) AndAlso Not t.IsAbstract).
+            Select(Function(t) CType(Activator.CreateInstance(t), IExtensionApplication)).ToList()
+        For Each application In applications
+            application.Initialize()
+        Next
+        For Each commandName In args.Skip(1)
+            RunCommand(addIn, commandName)
+        Next
+        Do While System.Windows.Forms.Application.OpenForms.Count > 0
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        For Each application In applications
+            application.Terminate()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Runs the method whose CommandMethod attribute carries this global name, on a new instance
+    ''' of its class unless it is Shared.
+    ''' </summary>
+    Private Sub RunCommand(ByVal addIn As Assembly, ByVal command As String)
+        Console.WriteLine(vbLf & "Command: " & command)
+        For Each type In addIn.GetTypes()
+            For Each method In type.GetMethods()
+                Dim attribute = method.GetCustomAttribute(Of CommandMethodAttribute)()
+                If attribute IsNot Nothing AndAlso String.Equals(attribute.GlobalName, command, StringComparison.OrdinalIgnoreCase) Then
+                    method.Invoke(If(method.IsStatic, Nothing, Activator.CreateInstance(type)), Nothing)
+                    Return
+                End If
+            Next
+        Next
+        Console.WriteLine("Unknown command """ & command.ToUpperInvariant() & """.")
+    End Sub
+End Module
