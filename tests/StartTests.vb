@@ -1,0 +1,25 @@
+Imports BlockPlotting
+Imports Localization
+
+''' <summary>
+''' J1 and J2: the host loads the add-in and runs BPLT.
+''' </summary>
+Public Class StartTests
+    Private ReadOnly addIn As String = GetType(BlockPlotter.StartAcad).Assembly.Location
+
+    <Fact>
+    Public Sub LoadingActivatesTheRefusingLicenceAndWritesTheProductLine()
+        Reset()
+        Dim output = CommandLine(Sub() Host.Main({addIn}))
+        Assert.Contains("Block Plotter" & StringTable.LoadString239() & "2.0.0.0", output)
+        Assert.NotEqual("success!", LicenseManager.ActiveLicense.CheckLicenseOrTrial(False, 0, False))
+    End Sub
+
+    <Fact>
+    Public Sub BpltShowsTheVersionMessageWhenTheVersionVariableIsUnknown()
+        Reset()
+        Dim said = Answering(Sub() Host.Main({addIn, "BPLT"}), DialogResult.OK)
+        Assert.Equal({StringTable.LoadString246()}, said)
+        Assert.Empty(System.Windows.Forms.Application.OpenForms.OfType(Of BlockPlotter.FrmBlockPlotter))
+    End Sub
+End Class
