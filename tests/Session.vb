@@ -23,7 +23,9 @@ Friend Module Session
         For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
             form.Dispose()
         Next
-        My.Settings.Reset()
+        For Each setting As Configuration.SettingsProperty In My.Settings.Properties
+            My.Settings(setting.Name) = Convert.ChangeType(setting.DefaultValue, setting.PropertyType, Globalization.CultureInfo.InvariantCulture)
+        Next
         Dim documents = Core.Application.DocumentManager
         For Each d As Document In documents
             If d.Name <> "Drawing1.dwg" Then d.CloseAndDiscard()
@@ -69,6 +71,13 @@ Friend Module Session
     ''' </summary>
     Friend Function Plotted(ByVal action As Action) As List(Of String)
         Return CommandLine(action).Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.StartsWith("PLOT ")).ToList()
+    End Function
+
+    ''' <summary>
+    ''' The value of one field of a PLOT line, e.g. Field(sheet, "window").
+    ''' </summary>
+    Friend Function Field(ByVal sheet As String, ByVal name As String) As String
+        Return Text.RegularExpressions.Regex.Match(sheet, "[ ;]" & name & "=([^;]*)").Groups(1).Value
     End Function
 
     Friend Function CommandLine(ByVal action As Action) As String
@@ -133,6 +142,14 @@ Friend Module Session
         End Try
         Return said
     End Function
+
+    ''' <summary>
+    ''' Clicks a button of the window while a modal box has the window disabled, as a click on
+    ''' the running window would in AutoCAD.
+    ''' </summary>
+    Friend Sub Press(ByVal button As Button)
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
+    End Sub
 
     Private Function Descendants(ByVal parent As Control) As List(Of Control)
         Dim all As New List(Of Control)
