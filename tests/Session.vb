@@ -34,6 +34,7 @@ Friend Module Session
             documents.MdiActiveDocument = d
         Next
         Core.Application.SetSystemVariable("TILEMODE", 1)
+        Core.Application.SetSystemVariable(Localization.StringTable.LoadString245(), Nothing)
         For Each f In Directory.GetFiles(Path.Combine(AppPath, "Config")).Concat(Directory.GetFiles(AppPath, "*.txt"))
             File.Delete(f)
         Next

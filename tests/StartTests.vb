@@ -16,6 +16,28 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub BpltOpensTheWindowModelessOnceSetvarGivesTheVersion()
+        Reset()
+        Dim seen As BlockPlotter.FrmBlockPlotter = Nothing
+        Dim modal As Boolean = True
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                seen = System.Windows.Forms.Application.OpenForms.OfType(Of BlockPlotter.FrmBlockPlotter).FirstOrDefault(Function(f) f.Visible)
+                If seen Is Nothing Then Return
+                timer.Stop()
+                modal = seen.Modal
+                seen.CmdClose.PerformClick()
+            End Sub
+        timer.Start()
+        Dim said = Answering(Sub() Host.Main({addIn, "SETVAR", StringTable.LoadString245(), "24.1", "BPLT"}))
+        timer.Dispose()
+        Assert.Empty(said)
+        Assert.NotNull(seen)
+        Assert.False(modal)
+    End Sub
+
+    <Fact>
     Public Sub BpltShowsTheVersionMessageWhenTheVersionVariableIsUnknown()
         Reset()
         Dim said = Answering(Sub() Host.Main({addIn, "BPLT"}), DialogResult.OK)

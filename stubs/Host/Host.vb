@@ -1,13 +1,14 @@
 ' Stand-in for the AutoCAD host program. It does AutoCAD's part for an add-in: loads the DLL,
 ' calls Initialize on its IExtensionApplication types, runs each named command, and keeps the
-' window loop going while a form is open. Plotters/ and Plot Styles/ beside it hold the sample
+' window loop going while a form is open. AutoCAD's SETVAR <name> <value> among the commands sets
+' a system variable, the value as text. Plotters/ and Plot Styles/ beside it hold the sample
 ' devices and style sheets.
 Imports Autodesk.AutoCAD.Runtime
 
 Public Module Host
     Public Sub Main(ByVal args As String())
         If args.Length = 0 Then
-            Console.WriteLine("Usage: acad.exe <add-in dll> [COMMAND ...]")
+            Console.WriteLine("Usage: acad.exe <add-in dll> [COMMAND | SETVAR <name> <value> ...]")
             Return
         End If
         Dim addIn = Assembly.LoadFrom(args(0))
@@ -17,9 +18,17 @@ Public Module Host
         For Each application In applications
             application.Initialize()
         Next
-        For Each commandName In args.Skip(1)
-            RunCommand(addIn, commandName)
-        Next
+        Dim i = 1
+        Do While i < args.Length
+            If String.Equals(args(i), "SETVAR", StringComparison.OrdinalIgnoreCase) AndAlso i + 2 < args.Length Then
+                Console.WriteLine(vbLf & "Command: SETVAR " & args(i + 1) & " " & args(i + 2))
+                Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable(args(i + 1), args(i + 2))
+                i += 3
+            Else
+                RunCommand(addIn, args(i))
+                i += 1
+            End If
+        Loop
         Do While System.Windows.Forms.Application.OpenForms.Count > 0
             System.Windows.Forms.Application.DoEvents()
             Threading.Thread.Sleep(10)
