@@ -150,11 +150,12 @@ Public Class PlotTests
     <Fact>
     Public Sub SaveActiveDrawingWritesTheOpenDrawingToItsPath()
         Dim folder = Reset()
-        Dim dwg = TitleBlocks(folder, "save.dwg")
+        Dim dwg = TitleBlocks(folder, "Save.dwg")
         Dim form As New FrmBlockPlotter()
         FrmBlockPlotter.OpenADrawingFile(dwg)
         form.UnlockAlllayers()
         form.SaveActiveDrawing()
+        Assert.Equal({dwg}, Directory.GetFiles(folder))
         Dim saved = File.ReadAllLines(dwg)
         Assert.Contains("LAYER Frame", saved)
         Assert.Contains("INSERT Model DG_TITLE_BLOCK 300 0 0 0.5 3 1", saved)

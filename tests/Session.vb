@@ -17,7 +17,8 @@ Friend Module Session
 
     ''' <summary>
     ''' Settings back to their defaults, only the start drawing open, no Config files, and a new
-    ''' empty folder for the test's drawings.
+    ''' empty folder for the test's drawings, named with a capital as Windows folders often are
+    ''' (the add-in lower-cases the paths it opens).
     ''' </summary>
     Friend Function Reset() As String
         For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
@@ -38,7 +39,7 @@ Friend Module Session
         For Each f In Directory.GetFiles(Path.Combine(AppPath, "Config")).Concat(Directory.GetFiles(AppPath, "*.txt"))
             File.Delete(f)
         Next
-        Dim folder = Path.Combine(Path.GetTempPath(), "bplt-" & Guid.NewGuid().ToString("N"))
+        Dim folder = Path.Combine(Path.GetTempPath(), "Bplt-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         Return folder
     End Function

@@ -395,12 +395,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
 
         ''' <summary>
-        ''' Reads a drawing file into this database; a missing or unreadable file throws.
+        ''' Reads a drawing file into this database, its path matched ignoring case as on Windows; a
+        ''' missing or unreadable file throws.
         ''' </summary>
         Public Sub ReadDwgFile(ByVal fileName As String, ByVal share As FileShare, ByVal allowCPConversion As Boolean, ByVal password As String)
             Dim lines As String()
             Try
-                lines = File.ReadAllLines(fileName)
+                lines = File.ReadAllLines(OnDisk(fileName))
             Catch ex As System.Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is ArgumentException
                 Throw New Runtime.Exception("eFileNotFound: " & fileName)
             End Try
@@ -445,7 +446,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
 
         ''' <summary>
-        ''' Writes this database in the format ReadDwgFile reads; the file becomes its Filename.
+        ''' Writes this database in the format ReadDwgFile reads, to the path matched as ReadDwgFile
+        ''' matches it; the file becomes its Filename.
         ''' </summary>
         Public Sub SaveAs(ByVal fileName As String, ByVal bBakAndRename As Boolean, ByVal version As DwgVersion, ByVal security As SecurityParameters)
             Dim output As New List(Of String) From {"LIMITS " & Text(Limmin.X, Limmin.Y, Limmax.X, Limmax.Y)}
@@ -463,9 +465,28 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                                Text(ref.Position.X, ref.Position.Y, ref.Position.Z, ref.ScaleFactors.X, ref.ScaleFactors.Y, ref.ScaleFactors.Z))
                 Next
             Next
-            File.WriteAllLines(fileName, output)
+            File.WriteAllLines(OnDisk(fileName), output)
             Me.Filename = fileName
         End Sub
+
+        ''' <summary>
+        ''' The path as a Windows file system finds it: each folder and file of it that exists on
+        ''' disk is matched ignoring case; what matches nothing stays as given.
+        ''' </summary>
+        Private Shared Function OnDisk(ByVal fileName As String) As String
+            Dim found = Path.GetPathRoot(fileName)
+            For Each part In fileName.Substring(found.Length).Split(Path.DirectorySeparatorChar)
+                Dim given = Path.Combine(found, part)
+                Dim folder = If(found = "", ".", found)
+                If File.Exists(given) OrElse Directory.Exists(given) OrElse Not Directory.Exists(folder) Then
+                    found = given
+                Else
+                    Dim match = New DirectoryInfo(folder).EnumerateFileSystemInfos().FirstOrDefault(Function(i) String.Equals(i.Name, part, StringComparison.OrdinalIgnoreCase))
+                    found = If(match Is Nothing, given, Path.Combine(found, match.Name))
+                End If
+            Next
+            Return found
+        End Function
 
         ''' <summary>
         ''' Copies the given block definitions into the table named by owner. A same-named
