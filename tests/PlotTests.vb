@@ -104,15 +104,22 @@ Public Class PlotTests
     <Fact>
     Public Sub CancellingStopsBeforeTheNextDrawingAndRemovesFinishedRows()
         Dim folder = Reset()
-        Dim first = WriteDrawing(folder, "a.dwg", "BLOCK DG_TITLE_BLOCK 0 0 10 10", "INSERT Model DG_TITLE_BLOCK 0 0 0")
-        Dim second = TitleBlocks(folder, "b.dwg")
-        Dim form = ReadyForm(first, second)
-        My.Settings.PaperType = "A0"
+        Dim drawings = Enumerable.Range(1, 6).Select(Function(i) WriteDrawing(folder, i & ".dwg", "BLOCK DG_TITLE_BLOCK 0 0 10 10", "INSERT Model DG_TITLE_BLOCK 0 0 0")).ToArray()
+        Dim form = ReadyForm(drawings)
+        Dim clicker As New Timer With {.Interval = 1}
+        AddHandler clicker.Tick,
+            Sub()
+                If form.LstDrawings.Items.Cast(Of ListViewItem).Count(Function(r) r.BackColor = Color.LemonChiffon) < 2 Then Return
+                clicker.Stop()
+                form.CmdCancelPlot.PerformClick()
+            End Sub
+        clicker.Start()
         Dim said As List(Of String) = Nothing
-        Dim sheets = Plotted(Sub() said = Answering(Sub() form.RunBatchPlot(), New Action(Sub() Press(form.CmdCancelPlot)), DialogResult.OK))
-        Assert.Empty(sheets)
-        Assert.Equal("You have cancelled the print process. Printing Stopped. ", said(1))
-        Assert.Equal({second}, form.LstDrawings.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        Dim sheets = Plotted(Sub() said = Answering(Sub() form.RunBatchPlot()))
+        clicker.Dispose()
+        Assert.Equal({"You have cancelled the print process. Printing Stopped. "}, said)
+        Assert.InRange(sheets.Count, 3, drawings.Length - 1)
+        Assert.Equal(drawings.Skip(sheets.Count), form.LstDrawings.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
         Assert.True(form.CmdPlot.Enabled)
     End Sub
 

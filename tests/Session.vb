@@ -145,14 +145,6 @@ Friend Module Session
         Return said
     End Function
 
-    ''' <summary>
-    ''' Clicks a button of the window while a modal box has the window disabled, as a click on
-    ''' the running window would in AutoCAD.
-    ''' </summary>
-    Friend Sub Press(ByVal button As Button)
-        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
-    End Sub
-
     Private Function Descendants(ByVal parent As Control) As List(Of Control)
         Dim all As New List(Of Control)
         For Each child As Control In parent.Controls

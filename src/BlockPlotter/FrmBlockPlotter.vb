@@ -609,7 +609,7 @@ outofhere:
         ''' </summary>
         Public Sub RemoveCompleted()
             ' Remove the drawings that have been completed (marked in yellow).
-            For Each item As ListViewItem In LstDrawings.Items
+            For Each item As ListViewItem In LstDrawings.Items.Cast(Of ListViewItem).ToList()
                 If item.BackColor = Color.LemonChiffon Then
                     item.Remove()
                 End If

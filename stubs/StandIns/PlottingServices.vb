@@ -54,7 +54,8 @@ Namespace Autodesk.AutoCAD.PlottingServices
     End Class
 
     ''' <summary>
-    ''' A progress window that shows nothing: it only keeps what it is told.
+    ''' A progress window that shows nothing: it keeps what it is told and, as AutoCAD's does,
+    ''' keeps window messages flowing at each sheet.
     ''' </summary>
     Public Class PlotProgressDialog
         Implements IDisposable
@@ -90,9 +91,11 @@ Namespace Autodesk.AutoCAD.PlottingServices
         End Sub
 
         Public Sub OnBeginSheet()
+            System.Windows.Forms.Application.DoEvents()
         End Sub
 
         Public Sub OnEndSheet()
+            System.Windows.Forms.Application.DoEvents()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
