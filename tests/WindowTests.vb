@@ -145,6 +145,24 @@ Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub SettingsNeverAssignedKeepTheirDefaultsThroughASave()
+        Reset()
+        ' A first start: no user.config yet (Mono keeps it in a folder named after the program).
+        Dim saved = Path.DirectorySeparatorChar & Path.GetFileName(Reflection.Assembly.GetEntryAssembly().Location) & "_"
+        For Each config In Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "user.config", SearchOption.AllDirectories)
+            If config.Contains(saved) Then File.Delete(config)
+        Next
+        Dim first As New My.MySettings()
+        first.DelayTime = 20
+        first.Save()
+        Dim reloaded As New My.MySettings()
+        Assert.Equal(20, reloaded.DelayTime)
+        Assert.Equal("None", reloaded.PlotterName)
+        Assert.Equal("None", reloaded.PlotStyle)
+        Assert.Equal("0", reloaded.Iz)
+    End Sub
+
+    <Fact>
     Public Sub ClosingSavesTheDelay()
         Reset()
         My.Settings.DelayTime = 20
