@@ -588,7 +588,7 @@ Namespace BlockPlotter
             End If
 outofhere:
 
-            acVarValue = 2
+            acVarValue = 1
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", acVarValue)
             bgPlotValue = 0
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bgPlotValue)
@@ -599,7 +599,7 @@ outofhere:
             My.Settings.Crashed = False
             My.Settings.Save()
 
-            Dim val5 As Integer = 2
+            Dim val5 As Integer = 1
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PSTYLEPOLICY", val5)
         End Sub
 
@@ -999,7 +999,7 @@ outofhere:
             objWriterNoWS.Write("The end:")
             objWriterNoWS.Close()
 
-            acVarValue = 2
+            acVarValue = 1
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", acVarValue)
             bgPlotValue = 0
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bgPlotValue)
@@ -1142,7 +1142,7 @@ outofhere:
 
                 End If
 
-                Dim val5 As Integer = 2
+                Dim val5 As Integer = 1
                 Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PSTYLEPOLICY", val5)
 
             End If
@@ -1152,7 +1152,7 @@ outofhere:
 
             Dim oldVal As Integer
 
-            ' PSTYLEPOLICY is set to 0 before Print. Print sets it to 2 only when the licence
+            ' PSTYLEPOLICY is set to 0 before Print. Print sets it back to 1 only when the licence
             ' check passes, so after a failed check it stays 0.
             oldVal = 0
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PSTYLEPOLICY", oldVal)

@@ -122,9 +122,13 @@ Namespace Autodesk.AutoCAD.ApplicationServices.Core
         End Function
 
         ''' <summary>
-        ''' TILEMODE 0 makes Layout1 the current layout, any other value the Model layout.
+        ''' TILEMODE 0 makes Layout1 the current layout, 1 the Model layout. As in AutoCAD, TILEMODE
+        ''' and PSTYLEPOLICY take only 0 or 1; any other value throws eInvalidInput.
         ''' </summary>
         Public Shared Sub SetSystemVariable(ByVal name As String, ByVal value As Object)
+            If {"TILEMODE", "PSTYLEPOLICY"}.Contains(name.ToUpperInvariant()) AndAlso Not {0, 1}.Contains(Convert.ToInt32(value)) Then
+                Throw New Runtime.Exception("eInvalidInput: " & name & " takes 0 or 1")
+            End If
             If name.ToUpperInvariant() = "TILEMODE" Then
                 DocumentManager.MdiActiveDocument.Database.TileMode = Convert.ToInt32(value) <> 0
             Else
