@@ -99,6 +99,20 @@ Public Class PlotTests
         Dim row = form.LstDrawings.Items(0)
         Assert.StartsWith(missing & " cannot not be loaded.", row.Text)
         Assert.NotEqual(Color.LemonChiffon, row.BackColor)
+
+        ' Multiple-block mode: the drawing the user has open is neither plotted nor discarded.
+        Dim mine = TitleBlocks(folder, "Mine.dwg")
+        FrmBlockPlotter.OpenADrawingFile(mine)
+        Dim z = TitleBlocks(folder, "z.dwg")
+        form = ReadyForm(missing, z)
+        form.ChkLiBlocks.Items.Add("DG_TITLE_BLOCK", True)
+        Dim said As List(Of String) = Nothing
+        sheets = Plotted(Sub() said = Answering(Sub() form.RunBatchPlot()))
+        Assert.StartsWith(missing & " cannot be loaded.", said.Single())
+        Assert.Equal({z, z}.Select(Function(d) d.ToLower()), sheets.Select(Function(s) Field(s, "document")))
+        Assert.Equal(mine.ToLower(), Core.Application.DocumentManager.MdiActiveDocument.Name)
+        Assert.NotEqual(Color.LemonChiffon, form.LstDrawings.Items(0).BackColor)
+        Assert.Equal(z, ConfigValue("NextFile", "/DocumentElement/Blocks/FileName"))
     End Sub
 
     <Fact>

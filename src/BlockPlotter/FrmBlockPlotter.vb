@@ -450,9 +450,9 @@ Namespace BlockPlotter
 
                     For val = 0 To LstDrawings.Items.Count - 1
 
-                        ' This inner Try covers only opening and unlocking. After a failed open,
-                        ' the block plots and CloseAndDiscard below run against whichever document
-                        ' is then active.
+                        ' This inner Try covers only opening and unlocking. A drawing that fails to
+                        ' open is skipped: nothing is plotted or closed in its place, and its row
+                        ' stays unmarked.
                         Try
 
                             If My.Settings.CancelPrint = False Then
@@ -476,6 +476,11 @@ Namespace BlockPlotter
                         Catch AcadEx As Autodesk.AutoCAD.Runtime.Exception
 
                             MsgBox(LstDrawings.Items.Item(val).Text & " cannot be loaded. Original error/warning is: " & AcadEx.Message)
+                            tmr.Stop()
+                            rr = My.Settings.DrawingCounter
+                            My.Settings.DrawingCounter = rr + 1
+                            My.Settings.Save()
+                            Continue For
 
                         End Try
 
@@ -881,6 +886,11 @@ outofhere:
                         Catch AcadEx As Autodesk.AutoCAD.Runtime.Exception
 
                             MsgBox(LstDrawings.Items.Item(val).Text & " cannot be loaded. Original error/warning is: " & AcadEx.Message)
+                            tmr.Stop()
+                            rr = My.Settings.DrawingCounter
+                            My.Settings.DrawingCounter = rr + 1
+                            My.Settings.Save()
+                            Continue For
 
                         End Try
                         My.Settings.CurrentDrawing = LstDrawings.Items.Item(val).Text
