@@ -155,6 +155,7 @@ Public Class PlotTests
         ReadyForm(drawings).Dispose()
         My.Settings.Crashed = True
         My.Settings.DrawingCounter = 0
+        FrmBlockPlotter.OpenADrawingFile(drawings(2))
         Dim form As New FrmBlockPlotter()
         Dim said As List(Of String) = Nothing
         Dim sheets = Plotted(Sub() said = Answering(Sub()
@@ -166,6 +167,8 @@ Public Class PlotTests
         Assert.Equal("0", ConfigValue("Questions", "/DocumentElement/Questions/Starting"))
         Assert.False(My.Settings.Crashed)
         Assert.Equal(3, My.Settings.DrawingCounter)
+        ' c.dwg was open before the resume, so it stays open.
+        Assert.Equal(drawings(2).ToLower(), Core.Application.DocumentManager.MdiActiveDocument.Name)
     End Sub
 
     <Fact>

@@ -234,8 +234,7 @@ Namespace BlockPlotter
         ''' <summary>
         ''' This is the resume version of the batch loop, run by Shown for the single drawing it
         ''' places in LstDrawings. Unlike RunBatchPlot, it does not reset Erasers.txt, Questions.xml
-        ''' or DrawingCounter, does not kill DWGEXPORT, always discards the active document, and
-        ''' derives progress from DrawingCounter.
+        ''' or DrawingCounter, does not kill DWGEXPORT, and derives progress from DrawingCounter.
         ''' </summary>
         Public Sub actOnCrash()
 
@@ -365,10 +364,11 @@ Namespace BlockPlotter
 
                         End If
 
-                        ' actOnCrash closes the active document even when it was already open
-                        ' before the run, whereas RunBatchPlot checks IsActiveDocumentOpen first.
-                        ' Discarding also drops the layer unlocking.
-                        Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.CloseAndDiscard()
+                        ' As in RunBatchPlot, only drawings this resume opened are discarded, which
+                        ' also drops the layer unlocking.
+                        If IsActiveDocumentOpen = False Then
+                            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.CloseAndDiscard()
+                        End If
 
                         tmr.Stop()
 
@@ -541,7 +541,9 @@ Namespace BlockPlotter
 
                         End If
 
-                        Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.CloseAndDiscard()
+                        If IsActiveDocumentOpen = False Then
+                            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.CloseAndDiscard()
+                        End If
 
                         tmr.Stop()
 
