@@ -40,8 +40,9 @@ Public Class PlotTests
         Assert.Contains("type=Extents; window=0,0,0,0;", sheets(2))
         Dim rows = form.LstDrawings.Items.Cast(Of ListViewItem).ToList()
         Assert.All(rows, Sub(r) Assert.Equal(Color.LemonChiffon, r.BackColor))
-        Assert.Equal(b & "!DG_TITLE_BLOCK!0Warning", rows(1).Text)
-        Assert.Equal(StringTable.LoadString206() & a & StringTable.LoadString207() & "DG_TITLE_BLOCK" & StringTable.LoadString207() & "2", rows(0).Text)
+        Assert.Equal({a, b}, rows.Select(Function(r) r.Text))
+        Assert.Equal(b & "!DG_TITLE_BLOCK!0Warning", rows(1).ToolTipText)
+        Assert.Equal(StringTable.LoadString206() & a & StringTable.LoadString207() & "DG_TITLE_BLOCK" & StringTable.LoadString207() & "2", rows(0).ToolTipText)
         Dim erasers = File.ReadAllText(Path.Combine(AppPath, "Erasers.txt"))
         Assert.StartsWith("Marks File", erasers)
         Assert.EndsWith("The end:", erasers)
@@ -51,6 +52,9 @@ Public Class PlotTests
         Assert.Equal(0, My.Settings.DrawingCounter)
         Assert.False(My.Settings.Crashed)
         Assert.Equal("Drawing1.dwg", Core.Application.DocumentManager.MdiActiveDocument.Name)
+        ' Plotting the same list again, as Print does: saved, then run.
+        form.SaveDrawingList()
+        Assert.Equal(sheets, Plotted(Sub() form.RunBatchPlot()))
     End Sub
 
     <Fact>
@@ -97,7 +101,8 @@ Public Class PlotTests
         Dim sheets = Plotted(Sub() form.RunBatchPlot())
         Assert.Equal(2, sheets.Count)
         Dim row = form.LstDrawings.Items(0)
-        Assert.StartsWith(missing & " cannot not be loaded.", row.Text)
+        Assert.Equal(missing, row.Text)
+        Assert.StartsWith(missing & " cannot not be loaded.", row.ToolTipText)
         Assert.NotEqual(Color.LemonChiffon, row.BackColor)
 
         ' Multiple-block mode: the drawing the user has open is neither plotted nor discarded.

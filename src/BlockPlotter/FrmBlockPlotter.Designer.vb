@@ -395,6 +395,7 @@ Namespace BlockPlotter
             Me.LstDrawings.HideSelection = False
             Me.LstDrawings.Location = New System.Drawing.Point(3, 16)
             Me.LstDrawings.Name = "LstDrawings"
+            Me.LstDrawings.ShowItemToolTips = True
             Me.LstDrawings.Size = New System.Drawing.Size(484, 329)
             Me.LstDrawings.Sorting = System.Windows.Forms.SortOrder.Ascending
             Me.LstDrawings.TabIndex = 45

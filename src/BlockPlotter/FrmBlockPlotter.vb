@@ -395,10 +395,10 @@ Namespace BlockPlotter
                         PbPrintBlocks.Update()
                         PbPrintBlocks.Value = LblDrawingCounter.Text
 
-                        ' Columns(0).ListView is LstDrawings itself. From here on the row holds
-                        ' the status text instead of the path, so the Erasers.txt line below and
-                        ' any later SaveDrawingList write the status text.
-                        LstDrawings.Columns(0).ListView.Items.Item(val).Text = My.Settings.ErrorString
+                        ' Columns(0).ListView is LstDrawings itself. The row keeps its path and shows
+                        ' the status as its tooltip, so a later SaveDrawingList and run still find
+                        ' the drawing.
+                        LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
 
                         Me.Refresh()
 
@@ -410,15 +410,15 @@ Namespace BlockPlotter
                         My.Settings.ErrorString = LstDrawings.Items.Item(val).Text & " cannot not be loaded. Original error/warning is: " & AcadEx.Message
                         My.Settings.Save()
 
-                        LstDrawings.Columns(0).ListView.Items.Item(val).Text = My.Settings.ErrorString
+                        LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
 
                     End Try
                     ' One line is written per row, whether the drawing plotted or failed, e.g.
-                    ' MicroDrawing <row text> is titleless. followed by a space. actOnCrash
+                    ' MicroDrawing <status> is titleless. followed by a space. actOnCrash
                     ' appends to the file left by the interrupted run.
                     Dim objWriter As System.IO.StreamWriter = File.AppendText(GetAppPath() & "\Erasers.txt")
                     objWriter.Write("Micro")
-                    objWriter.Write("Drawing " & LstDrawings.Items.Item(val).Text & " is titleless.")
+                    objWriter.Write("Drawing " & My.Settings.ErrorString & " is titleless.")
                     objWriter.WriteLine(" ")
                     objWriter.Close()
 
@@ -562,13 +562,13 @@ Namespace BlockPlotter
                         PbPrintBlocks.Update()
                         PbPrintBlocks.Value = LblDrawingCounter.Text
 
-                        LstDrawings.Columns(0).ListView.Items.Item(val).Text = My.Settings.ErrorString
+                        LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
 
                         Me.Refresh()
 
                         Dim objWriter As System.IO.StreamWriter = File.AppendText(GetAppPath() & "\Erasers.txt")
                         objWriter.Write("Micro")
-                        objWriter.Write("Drawing " & LstDrawings.Items.Item(val).Text & " is titleless.")
+                        objWriter.Write("Drawing " & My.Settings.ErrorString & " is titleless.")
                         objWriter.WriteLine(" ")
                         objWriter.Close()
 
@@ -812,7 +812,7 @@ outofhere:
                         PbPrintBlocks.Value = val + 1
 
                         ' Update the 'errors list'
-                        LstDrawings.Columns(0).ListView.Items.Item(val).Text = My.Settings.ErrorString
+                        LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
 
                         ' Update the stats label...
                         FraDrawings.Text = "Remaining Drawings: " & LstDrawings.Items.Count - val - 1
@@ -823,14 +823,13 @@ outofhere:
                         My.Settings.ErrorString = LstDrawings.Items.Item(val).Text & " cannot not be loaded. Original error/ warning: " & AcadEx.Message
                         My.Settings.Save()
 
-                        LstDrawings.Columns(0).ListView.Items.Item(val).Text = My.Settings.ErrorString
+                        LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
 
                     End Try
-                    ' This runs after the row text was replaced, so on success the line names the
-                    ' status string, not the drawing path.
+                    ' The line names the status string (ErrorString), not the drawing path.
                     Dim errWriter As System.IO.StreamWriter = File.AppendText(GetAppPath() & "\Erasers.txt")
                     errWriter.Write("Micro")
-                    errWriter.Write("Drawing " & LstDrawings.Items.Item(val).Text & " is titleless.")
+                    errWriter.Write("Drawing " & My.Settings.ErrorString & " is titleless.")
                     errWriter.WriteLine(" ")
                     errWriter.Close()
 
@@ -970,7 +969,7 @@ outofhere:
                         PbPrintBlocks.Value = val + 1
 
                         ' Update the 'errors list'
-                        LstDrawings.Columns(0).ListView.Items.Item(val).Text = My.Settings.ErrorString
+                        LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
 
                         ' Update the stats label...
                         FraDrawings.Text = "Remaining Drawings: " & LstDrawings.Items.Count - val - 1
@@ -978,7 +977,7 @@ outofhere:
 
                         Dim errWriter As System.IO.StreamWriter = File.AppendText(GetAppPath() & "\Erasers.txt")
                         errWriter.Write("Micro")
-                        errWriter.Write("Drawing " & LstDrawings.Items.Item(val).Text & " is titleless.")
+                        errWriter.Write("Drawing " & My.Settings.ErrorString & " is titleless.")
                         errWriter.WriteLine(" ")
                         errWriter.Close()
 
