@@ -1459,6 +1459,7 @@ outofhere:
                 End Using
             Catch AcadEx As Autodesk.AutoCAD.Runtime.Exception
             End Try
+            docLock.Dispose()
             Return count
         End Function
 

@@ -20,7 +20,17 @@ Namespace Autodesk.AutoCAD.ApplicationServices
     Public Class DocumentLock
         Implements IDisposable
 
+        Private document As Document
+
+        Friend Sub New(ByVal document As Document)
+            Me.document = document
+            document.Locks += 1
+        End Sub
+
         Public Sub Dispose() Implements IDisposable.Dispose
+            If document Is Nothing Then Return
+            document.Locks -= 1
+            document = Nothing
         End Sub
     End Class
 
@@ -41,14 +51,21 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             End Get
         End Property
 
+        ''' <summary>
+        ''' The locks taken on this document and not yet disposed.
+        ''' </summary>
+        Friend Locks As Integer
+
         Public Function LockDocument() As DocumentLock
-            Return New DocumentLock()
+            Return New DocumentLock(Me)
         End Function
 
         ''' <summary>
-        ''' Drops the document without saving; the last other open document becomes active.
+        ''' Drops the document without saving; the last other open document becomes active. As in
+        ''' AutoCAD, a document can't be closed while a lock on it is held: that throws.
         ''' </summary>
         Public Sub CloseAndDiscard()
+            If Locks > 0 Then Throw New Runtime.Exception("eLockViolation: the document is locked")
             Dim documents = Core.Application.DocumentManager
             documents.Documents.Remove(Me)
             If documents.MdiActiveDocument Is Me Then documents.MdiActiveDocument = documents.Documents.LastOrDefault()
