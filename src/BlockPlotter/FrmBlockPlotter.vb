@@ -70,6 +70,7 @@ Namespace BlockPlotter
             MyOpenFileDialog.SelectedPath = My.Settings.TemplatePath
             Dim dts As New ArrayList()
             Dim dt As New ArrayList()
+            Dim StartNow As Boolean = False
 
             If (MyOpenFileDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
                 Try
@@ -96,6 +97,7 @@ Namespace BlockPlotter
                             DialogResult.Yes Then
                             My.Settings.CommencePrinting = True
                             My.Settings.Save()
+                            StartNow = True
                         Else
                             My.Settings.CommencePrinting = False
                             My.Settings.Save()
@@ -158,9 +160,8 @@ Namespace BlockPlotter
                 CmdClearAll.Enabled = True
             End If
 
-            ' This reads the stored answer, so when the folder dialog is cancelled, the answer
-            ' given at the last folder pick decides whether printing starts.
-            If My.Settings.CommencePrinting = True Then
+            ' Only a Yes given in this pick starts printing; a cancelled or failed pick does not.
+            If StartNow = True Then
                 Print()
             End If
 
