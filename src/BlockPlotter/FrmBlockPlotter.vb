@@ -127,7 +127,7 @@ Namespace BlockPlotter
                         Next
                         My.Settings.TotalDrawingCount = System.Linq.Enumerable.Count(Of String)(AllFiles)
                         My.Settings.Save()
-                    Catch AcadEx As Autodesk.AutoCAD.Runtime.Exception
+                    Catch AcadEx As System.Exception When TypeOf AcadEx Is IOException OrElse TypeOf AcadEx Is UnauthorizedAccessException
                         MsgBox("Failed to find directory: " & AcadEx.Message)
                     End Try
                 Catch AcadEx As Autodesk.AutoCAD.Runtime.Exception
