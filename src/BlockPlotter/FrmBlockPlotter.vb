@@ -380,7 +380,7 @@ Namespace BlockPlotter
                         Drawinglist.Add(My.Settings.ErrorString)
 
                         ' DrawingCounter is the persisted resume position. It counts drawings
-                        ' finished since Print reset it, and Shown adds one to it to find where to
+                        ' finished or failed since Print reset it, and Shown adds one to it to find where to
                         ' restart.
                         rr = My.Settings.DrawingCounter
                         My.Settings.DrawingCounter = rr + 1
@@ -405,13 +405,16 @@ Namespace BlockPlotter
 
                     Catch AcadEx As Autodesk.AutoCAD.Runtime.Exception
 
-                        ' On an AutoCAD error the row is not coloured and DrawingCounter is not
-                        ' advanced, so RemoveCompleted keeps the row. The Erasers.txt and
+                        ' On an AutoCAD error the row is not coloured, so RemoveCompleted keeps the
+                        ' row; DrawingCounter still moves on to the next row. The Erasers.txt and
                         ' LastPlotted.xml writes below still run.
                         My.Settings.ErrorString = LstDrawings.Items.Item(val).Text & " cannot not be loaded. Original error/warning is: " & AcadEx.Message
                         My.Settings.Save()
 
                         LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
+                        rr = My.Settings.DrawingCounter
+                        My.Settings.DrawingCounter = rr + 1
+                        My.Settings.Save()
 
                     End Try
                     ' One line is written per row, whether the drawing plotted or failed, e.g.
@@ -825,6 +828,9 @@ outofhere:
                         My.Settings.Save()
 
                         LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
+                        rr = My.Settings.DrawingCounter
+                        My.Settings.DrawingCounter = rr + 1
+                        My.Settings.Save()
 
                     End Try
                     ' The line names the status string (ErrorString), not the drawing path.
