@@ -380,8 +380,8 @@ Namespace BlockPlotter
                         Drawinglist.Add(My.Settings.ErrorString)
 
                         ' DrawingCounter is the persisted resume position. It counts drawings
-                        ' finished or failed since Print reset it, and Shown adds one to it to find where to
-                        ' restart.
+                        ' finished or failed since Print reset it, and Shown adds one to it to find
+                        ' where to restart.
                         rr = My.Settings.DrawingCounter
                         My.Settings.DrawingCounter = rr + 1
                         My.Settings.Save()
@@ -1185,7 +1185,7 @@ outofhere:
             ' DWGTITLED 0 means the drawing has never been saved, so doc.Name is not a file path
             ' and a fallback path is used.
             If (Convert.ToInt16(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("DWGTITLED"))) = 0 Then
-                path = "C:\TestData\" & Today() & ".dwg"
+                path = "C:\TestData\" & Today().ToString("yyyy-MM-dd") & ".dwg"
             End If
             doc.Database.SaveAs(path, True, Autodesk.AutoCAD.DatabaseServices.DwgVersion.AC1027, doc.Database.SecurityParameters)
 
