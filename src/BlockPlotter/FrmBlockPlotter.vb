@@ -218,19 +218,22 @@ Namespace BlockPlotter
             doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             dbDoc = doc.Database
             docLock = doc.LockDocument()
-            Dim trans As Autodesk.AutoCAD.DatabaseServices.Transaction = dbDoc.TransactionManager.StartTransaction()
-            Dim tabTrans As Autodesk.AutoCAD.DatabaseServices.LayerTable
-            tabTrans = dbDoc.LayerTableId.GetObject(OpenMode.ForWrite)
-            Dim btrTrans As Autodesk.AutoCAD.DatabaseServices.LayerTableRecord
-            Dim st As SymbolTableEnumerator = tabTrans.GetEnumerator()
-            While st.MoveNext = True
-                btrTrans = st.Current.GetObject(OpenMode.ForWrite)
-                btrTrans = trans.GetObject(tabTrans.Item(btrTrans.Name), OpenMode.ForWrite)
-                tabTrans.UpgradeOpen()
-                btrTrans.IsLocked = False
-            End While
-            docLock.Dispose()
-            trans.Commit()
+            Using docLock
+                Dim trans As Autodesk.AutoCAD.DatabaseServices.Transaction = dbDoc.TransactionManager.StartTransaction()
+                Using trans
+                    Dim tabTrans As Autodesk.AutoCAD.DatabaseServices.LayerTable
+                    tabTrans = dbDoc.LayerTableId.GetObject(OpenMode.ForWrite)
+                    Dim btrTrans As Autodesk.AutoCAD.DatabaseServices.LayerTableRecord
+                    Dim st As SymbolTableEnumerator = tabTrans.GetEnumerator()
+                    While st.MoveNext = True
+                        btrTrans = st.Current.GetObject(OpenMode.ForWrite)
+                        btrTrans = trans.GetObject(tabTrans.Item(btrTrans.Name), OpenMode.ForWrite)
+                        tabTrans.UpgradeOpen()
+                        btrTrans.IsLocked = False
+                    End While
+                    trans.Commit()
+                End Using
+            End Using
         End Sub
         ''' <summary>
         ''' This is the resume version of the batch loop, run by Shown for the single drawing it
