@@ -94,6 +94,20 @@ Public Class PlotTests
     End Sub
 
     <Fact>
+    Public Sub EntitiesOnALockedLayerStopNeitherPlottingNorErasing()
+        Dim folder = Reset()
+        Dim form = ReadyForm()
+        Dim dwg = WriteDrawing(folder, "Locked.dwg", "LAYER Frame LOCKED", "BLOCK DG_TITLE_BLOCK 0 0 100 50", "BLOCK LOGO 0 0 5 5",
+            "INSERT Model LOGO 0 0 0 1 1 1 Frame", "INSERT Model DG_TITLE_BLOCK 10 20 0", "INSERT Model DG_TITLE_BLOCK 300 0 0 1 1 1 Frame")
+        FrmBlockPlotter.OpenADrawingFile(dwg)
+        Dim sheets = Plotted(Sub() BlockPlotting.BlockPlotUtilities.PlotBlockInAllSpaces("DG_TITLE_BLOCK"))
+        Assert.Equal({"10,20,110,70", "300,0,400,50"}, sheets.Select(Function(s) Field(s, "window")))
+        BlockPlotting.BlockPlotUtilities.EraseBlocksInActiveModel("DG_TITLE_BLOCK")
+        form.SaveActiveDrawing()
+        Assert.Equal({"INSERT Model LOGO 0 0 0 1 1 1 Frame"}, File.ReadAllLines(dwg).Where(Function(l) l.StartsWith("INSERT")))
+    End Sub
+
+    <Fact>
     Public Sub ADrawingThatCannotBeOpenedGetsItsStatusRow()
         Dim folder = Reset()
         Dim missing = Path.Combine(folder, "missing.dwg")

@@ -132,8 +132,8 @@ Public Class WindowTests
     Public Sub PickingADrawingListsTheBlocksPlacedInItsSpaces()
         Dim folder = Reset()
         Dim dwg = WriteDrawing(folder, "blocks.dwg",
-            "BLOCK TB1 0 0 10 10", "BLOCK TB2 0 0 10 10", "BLOCK UNUSED 0 0 1 1",
-            "INSERT Model TB1 0 0 0", "INSERT Paper TB2 5 5 0", "INSERT Model TB1 50 0 0")
+            "LAYER Frame LOCKED", "BLOCK TB1 0 0 10 10", "BLOCK TB2 0 0 10 10", "BLOCK UNUSED 0 0 1 1",
+            "INSERT Model TB1 0 0 0", "INSERT Paper TB2 5 5 0 1 1 1 Frame", "INSERT Model TB1 50 0 0")
         Dim form As New FrmBlockPlotter()
         form.Show()
         form.TabControl1.SelectedTab = form.TabPrintSettings

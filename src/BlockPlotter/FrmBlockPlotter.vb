@@ -1450,7 +1450,7 @@ outofhere:
                 Using tr
                     Dim btr As BlockTableRecord = tr.GetObject(btrId, OpenMode.ForRead)
                     For Each entId As ObjectId In btr
-                        Dim ent As Entity = TryCast(tr.GetObject(entId, OpenMode.ForWrite), Entity)
+                        Dim ent As Entity = TryCast(tr.GetObject(entId, OpenMode.ForRead), Entity)
                         If ent IsNot Nothing Then
                             Dim br As BlockReference = TryCast(ent, BlockReference)
                             If br IsNot Nothing Then

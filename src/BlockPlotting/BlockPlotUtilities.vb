@@ -54,7 +54,7 @@ Module BlockPlotUtilities
 
     ''' <summary>
     ''' Only references placed directly in the given block table record are checked; references
-    ''' nested inside other blocks are left alone.
+    ''' nested inside other blocks are left alone. References on locked layers are erased too.
     ''' </summary>
     Public Function EraseBlockReferences(ByVal blockId As ObjectId, ByVal blockName As String)
 
@@ -67,7 +67,7 @@ Module BlockPlotUtilities
                 Dim acBlkTblRec As BlockTableRecord
                 acBlkTblRec = tr.GetObject(blockId, OpenMode.ForWrite)
                 For Each objId In acBlkTblRec
-                    Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForWrite), Entity)
+                    Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForWrite, False, True), Entity)
                     If Not ent Is Nothing Then
                         Dim blkO As BlockReference = TryCast(ent, BlockReference)
                         If Not blkO Is Nothing Then
@@ -159,7 +159,7 @@ Module BlockPlotUtilities
 
                     For Each objId In acBlkTblRec
 
-                        Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForWrite), Entity)
+                        Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForRead), Entity)
                         If Not ent Is Nothing Then
                             Dim blkO As BlockReference = TryCast(ent, BlockReference)
 

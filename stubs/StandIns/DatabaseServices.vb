@@ -4,7 +4,7 @@
 '   LIMITS minX minY maxX maxY
 '   LAYER name [LOCKED]
 '   BLOCK name minX minY maxX maxY       (a definition and the extents of its geometry)
-'   INSERT Model|Paper name x y z [sx sy sz]   (a reference)
+'   INSERT Model|Paper name x y z [sx sy sz [layer]]   (a reference, on layer 0 unless named)
 Imports System.Globalization
 Imports Autodesk.AutoCAD.Geometry
 
@@ -44,7 +44,19 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         Public Function GetObject(ByVal mode As OpenMode) As DBObject
+            Return Open(mode, False)
+        End Function
+
+        ''' <summary>
+        ''' As in AutoCAD, an entity on a locked layer can't be opened for write unless the open is
+        ''' forced: that throws eOnLockedLayer.
+        ''' </summary>
+        Friend Function Open(ByVal mode As OpenMode, ByVal forceOpenOnLockedLayer As Boolean) As DBObject
             If Target Is Nothing Then Throw New Runtime.Exception("eNullObjectId")
+            Dim layer = If(TypeOf Target Is Entity, CType(Target, Entity).Layer, Nothing)
+            If mode = OpenMode.ForWrite AndAlso Not forceOpenOnLockedLayer AndAlso layer IsNot Nothing AndAlso layer.IsLocked Then
+                Throw New Runtime.Exception("eOnLockedLayer: " & layer.Name)
+            End If
             Return Target
         End Function
     End Structure
@@ -76,6 +88,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class Entity
         Inherits DBObject
+
+        ''' <summary>
+        ''' The entity's layer; Nothing for a temporary entity that no drawing holds.
+        ''' </summary>
+        Friend Property Layer As LayerTableRecord
 
         Public Overridable ReadOnly Property GeometricExtents As Extents3d
             Get
@@ -235,13 +252,25 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class LayerTable
         Inherits SymbolTable
+
+        ''' <summary>
+        ''' The record of that name, made unlocked when the table lacks it.
+        ''' </summary>
+        Friend Function Layer(ByVal name As String) As LayerTableRecord
+            Dim record = CType(Find(name), LayerTableRecord)
+            If record Is Nothing Then
+                record = New LayerTableRecord With {.Name = name}
+                Records.Add(record)
+            End If
+            Return record
+        End Function
     End Class
 
     Public Class Transaction
         Implements IDisposable
 
-        Public Function GetObject(ByVal id As ObjectId, ByVal mode As OpenMode) As DBObject
-            Return id.GetObject(mode)
+        Public Function GetObject(ByVal id As ObjectId, ByVal mode As OpenMode, Optional ByVal openErased As Boolean = False, Optional ByVal forceOpenOnLockedLayer As Boolean = False) As DBObject
+            Return id.Open(mode, forceOpenOnLockedLayer)
         End Function
 
         Public Sub Commit()
@@ -414,19 +443,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                             Limmin = New Point2d(Num(f(1)), Num(f(2)))
                             Limmax = New Point2d(Num(f(3)), Num(f(4)))
                         Case "LAYER"
-                            Dim layer = CType(layers.Find(f(1)), LayerTableRecord)
-                            If layer Is Nothing Then
-                                layer = New LayerTableRecord With {.Name = f(1)}
-                                layers.Records.Add(layer)
-                            End If
-                            layer.IsLocked = f.Length > 2 AndAlso f(2).ToUpperInvariant() = "LOCKED"
+                            layers.Layer(f(1)).IsLocked = f.Length > 2 AndAlso f(2).ToUpperInvariant() = "LOCKED"
                         Case "BLOCK"
                             blocks.Block(f(1)).Extents = New Extents3d(New Point3d(Num(f(2)), Num(f(3)), 0), New Point3d(Num(f(4)), Num(f(5)), 0))
                         Case "INSERT"
                             Dim space = If(f(1).ToUpperInvariant() = "MODEL", BlockTableRecord.ModelSpace, If(f(1).ToUpperInvariant() = "PAPER", BlockTableRecord.PaperSpace, Nothing))
                             If space Is Nothing Then Throw New FormatException()
                             Dim scale = If(f.Length > 8, New Scale3d(Num(f(6)), Num(f(7)), Num(f(8))), New Scale3d(1, 1, 1))
-                            blocks.Block(space).Entities.Add(New BlockReference(New Point3d(Num(f(3)), Num(f(4)), Num(f(5))), scale, blocks.Block(f(2))))
+                            blocks.Block(space).Entities.Add(New BlockReference(New Point3d(Num(f(3)), Num(f(4)), Num(f(5))), scale, blocks.Block(f(2))) With {.Layer = layers.Layer(If(f.Length > 9, f(9), "0"))})
                         Case Else
                             Throw New FormatException()
                     End Select
@@ -462,7 +486,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 For Each ref As BlockReference In layoutBlock.Entities.Where(Function(e) Not e.IsErased)
                     Dim block = CType(ref.BlockTableRecord.Target, BlockTableRecord)
                     output.Add("INSERT " & If(layoutBlock.Name = BlockTableRecord.ModelSpace, "Model", "Paper") & " " & block.Name & " " &
-                               Text(ref.Position.X, ref.Position.Y, ref.Position.Z, ref.ScaleFactors.X, ref.ScaleFactors.Y, ref.ScaleFactors.Z))
+                               Text(ref.Position.X, ref.Position.Y, ref.Position.Z, ref.ScaleFactors.X, ref.ScaleFactors.Y, ref.ScaleFactors.Z) & If(ref.Layer.Name = "0", "", " " & ref.Layer.Name))
                 Next
             Next
             File.WriteAllLines(OnDisk(fileName), output)
