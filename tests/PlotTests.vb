@@ -37,7 +37,7 @@ Public Class PlotTests
         Assert.Equal("PLOT document=" & a.ToLower() & "; layout=Model; device=PDF Writer.pc3; media=A3; type=Window; window=10,20,110,70; rotation=Degrees270; scale=ScaleToFit; style=monochrome.ctb", sheets(0))
         Assert.Contains("type=Window; window=300,0,350,150; rotation=Degrees000;", sheets(1))
         Assert.Contains("document=" & b.ToLower() & "; layout=Model;", sheets(2))
-        Assert.Contains("type=Extents; window=0,0,0,0;", sheets(2))
+        Assert.Contains("type=Extents; window=0,0,10,10;", sheets(2))
         Dim rows = form.LstDrawings.Items.Cast(Of ListViewItem).ToList()
         Assert.All(rows, Sub(r) Assert.Equal(Color.LemonChiffon, r.BackColor))
         Assert.Equal({a, b}, rows.Select(Function(r) r.Text))

@@ -273,8 +273,8 @@ Module BlockPlotUtilities
     End Sub
 
     ''' <summary>
-    ''' All-zero points make ZoomViewToPoints fall back to the drawing extents. The factor 1.01075
-    ''' zooms out about 1.1% beyond them.
+    ''' All-zero points make ZoomViewToPoints fall back to the drawing extents, which it hands back
+    ''' here. The factor 1.01075 zooms out the view about 1.1% beyond them.
     ''' </summary>
     Public Sub GetDrawingExtents(ByRef minX As Object, ByRef minY As Object, ByRef minZ As Object, ByRef maxX As Object, ByRef maxY As Object, ByRef maxZ As Object)
         Dim pMin As Point3d = New Point3d()
@@ -299,9 +299,9 @@ Module BlockPlotUtilities
     ''' <summary>
     ''' pMin and pMax both at the origin mean "use the extents". A pCenter away from the origin
     ''' keeps the current view size and recentres it. dFactor scales the final size, and 0 leaves
-    ''' the size unchanged.
+    ''' the size unchanged. The corners used are handed back through pMin and pMax.
     ''' </summary>
-    Public Sub ZoomViewToPoints(ByVal pMin As Point3d, ByVal pMax As Point3d, ByVal pCenter As Point3d, ByVal dFactor As Double)
+    Public Sub ZoomViewToPoints(ByRef pMin As Point3d, ByRef pMax As Point3d, ByVal pCenter As Point3d, ByVal dFactor As Double)
         Dim acDoc As Document = DocumentManager.MdiActiveDocument
         Dim acCurDb As Database = acDoc.Database
         Dim nCurVport As Integer = Convert.ToInt32(GetSystemVariable(StringTable.LoadString211()))
