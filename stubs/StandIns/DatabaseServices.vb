@@ -232,6 +232,18 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function GetEnumerator() As SymbolTableEnumerator
             Return New SymbolTableEnumerator(Records.Where(Function(r) Not r.IsErased).Select(Function(r) r.ObjectId).ToList())
         End Function
+
+        ''' <summary>
+        ''' The record of that name, made new when the table lacks it.
+        ''' </summary>
+        Protected Function Record(Of T As {SymbolTableRecord, New})(ByVal name As String) As T
+            Dim found = CType(Find(name), T)
+            If found Is Nothing Then
+                found = New T With {.Name = name}
+                Records.Add(found)
+            End If
+            Return found
+        End Function
     End Class
 
     Public Class BlockTable
@@ -241,12 +253,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' The record of that name, made with empty extents when the table lacks it.
         ''' </summary>
         Friend Function Block(ByVal name As String) As BlockTableRecord
-            Dim record = CType(Find(name), BlockTableRecord)
-            If record Is Nothing Then
-                record = New BlockTableRecord With {.Name = name}
-                Records.Add(record)
-            End If
-            Return record
+            Return Record(Of BlockTableRecord)(name)
         End Function
     End Class
 
@@ -257,12 +264,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' The record of that name, made unlocked when the table lacks it.
         ''' </summary>
         Friend Function Layer(ByVal name As String) As LayerTableRecord
-            Dim record = CType(Find(name), LayerTableRecord)
-            If record Is Nothing Then
-                record = New LayerTableRecord With {.Name = name}
-                Records.Add(record)
-            End If
-            Return record
+            Return Record(Of LayerTableRecord)(name)
         End Function
     End Class
 
