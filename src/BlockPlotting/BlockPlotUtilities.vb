@@ -32,8 +32,9 @@ Module BlockPlotUtilities
     ''' </summary>
     Public Sub EraseBlocksInDatabase(db As Database, BlockName As String)
 
-        ' The lock is held across both erase passes and released by the .Dispose() call below.
-        With DocumentManager.MdiActiveDocument.LockDocument
+        ' The lock is held across both erase passes and released when the Using block ends, also
+        ' when a pass throws.
+        Using docLock As DocumentLock = DocumentManager.MdiActiveDocument.LockDocument
             Dim ed As Editor = DocumentManager.MdiActiveDocument.Editor
             Dim btrSpace, btrModelSpace As ObjectId
             Using tr As Transaction = db.TransactionManager.StartTransaction()  'open transaction on the database.
@@ -46,9 +47,8 @@ Module BlockPlotUtilities
             ' even if the paper-space pass fails.
             EraseBlockReferences(btrModelSpace, BlockName)
             EraseBlockReferences(btrSpace, BlockName)
-            .Dispose()
 
-        End With
+        End Using
 
     End Sub
 
