@@ -326,14 +326,14 @@ Namespace BlockPlotter
                         ' becomes drawing!block!occurrences followed by Warning, e.g.
                         ' C:\Dwg\A.dwg!DG_TITLE_BLOCK!0Warning.
                         If My.Settings.TotalBlockOccurance = 0 Then
-                            Dim Top As Double = 0D
-                            Dim left As Double = 0D
-                            Dim bottom As Double = 0D
-                            Dim right As Double = 0D
-                            Dim Bescale As Double = 0D
-                            Dim ix As Double = 0D
+                            Dim minX As Double = 0
+                            Dim minY As Double = 0
+                            Dim minZ As Double = 0
+                            Dim maxX As Double = 0
+                            Dim maxY As Double = 0
+                            Dim maxZ As Double = 0
 
-                            BlockPlotUtilities.GetDrawingExtents(Top, left, bottom, right, Bescale, ix)
+                            BlockPlotUtilities.GetDrawingExtents(minX, minY, minZ, maxX, maxY, maxZ)
 
                             Dim cBw As Double = My.Settings.BEWidth
                             Dim CBh As Double = My.Settings.BEHeight
@@ -351,7 +351,7 @@ Namespace BlockPlotter
                                 My.Settings.Space = "Model"
                                 My.Settings.MS = True
                                 My.Settings.Save()
-                                BlockPlotUtilities.PlotBlockSheet(Top, left, right, Bescale, 0, 0, 0, "Extents")
+                                BlockPlotUtilities.PlotBlockSheet(minX, minY, maxX, maxY, 0, 0, 0, "Extents")
                             End If
 
                             If My.Settings.PS Then
@@ -359,7 +359,7 @@ Namespace BlockPlotter
                                 My.Settings.Space = "Paper"
                                 My.Settings.PS = True
                                 My.Settings.Save()
-                                BlockPlotUtilities.PlotBlockSheet(Top, left, right, Bescale, 0, 0, 0, "Extents")
+                                BlockPlotUtilities.PlotBlockSheet(minX, minY, maxX, maxY, 0, 0, 0, "Extents")
                             End If
                             ' ErrorString is assigned here only on the fallback path. Otherwise
                             ' the row below gets whatever ErrorString already holds.
@@ -509,14 +509,14 @@ Namespace BlockPlotter
                             My.Settings.Save()
                         Next
                         If My.Settings.TotalBlockOccurance = 0 Then
-                            Dim Top As Double = 0D
-                            Dim left As Double = 0D
-                            Dim bottom As Double = 0D
-                            Dim right As Double = 0D
-                            Dim Bescale As Double = 0D
-                            Dim ix As Double = 0D
+                            Dim minX As Double = 0
+                            Dim minY As Double = 0
+                            Dim minZ As Double = 0
+                            Dim maxX As Double = 0
+                            Dim maxY As Double = 0
+                            Dim maxZ As Double = 0
 
-                            BlockPlotUtilities.GetDrawingExtents(Top, left, bottom, right, Bescale, ix)
+                            BlockPlotUtilities.GetDrawingExtents(minX, minY, minZ, maxX, maxY, maxZ)
 
                             Dim cBw As Double = My.Settings.BEWidth
                             Dim CBh As Double = My.Settings.BEHeight
@@ -531,7 +531,7 @@ Namespace BlockPlotter
                                 My.Settings.Space = "Model"
                                 My.Settings.MS = True
                                 My.Settings.Save()
-                                BlockPlotUtilities.PlotBlockSheet(Top, left, right, Bescale, 0, 0, 0, "Extents")
+                                BlockPlotUtilities.PlotBlockSheet(minX, minY, maxX, maxY, 0, 0, 0, "Extents")
                             End If
 
                             If My.Settings.PS Then
@@ -539,7 +539,7 @@ Namespace BlockPlotter
                                 My.Settings.Space = "Paper"
                                 My.Settings.PS = True
                                 My.Settings.Save()
-                                BlockPlotUtilities.PlotBlockSheet(Top, left, right, Bescale, 0, 0, 0, "Extents")
+                                BlockPlotUtilities.PlotBlockSheet(minX, minY, maxX, maxY, 0, 0, 0, "Extents")
                             End If
                             ' At this point currentblockname holds the last checked block, so the
                             ' warning names only that block.
@@ -756,14 +756,14 @@ outofhere:
                         BlockPlotUtilities.PlotBlockInAllSpaces(TxtBlockName.Text)
 
                         If My.Settings.TotalBlockOccurance = 0 Then
-                            Dim Top As Double = 0D
-                            Dim left As Double = 0D
-                            Dim bottom As Double = 0D
-                            Dim right As Double = 0D
-                            Dim Bescale As Double = 0D
-                            Dim ix As Double = 0D
+                            Dim minX As Double = 0
+                            Dim minY As Double = 0
+                            Dim minZ As Double = 0
+                            Dim maxX As Double = 0
+                            Dim maxY As Double = 0
+                            Dim maxZ As Double = 0
 
-                            BlockPlotUtilities.GetDrawingExtents(Top, left, bottom, right, Bescale, ix)
+                            BlockPlotUtilities.GetDrawingExtents(minX, minY, minZ, maxX, maxY, maxZ)
 
                             Dim cBw As Double = My.Settings.BEWidth
                             Dim CBh As Double = My.Settings.BEHeight
@@ -778,7 +778,7 @@ outofhere:
                                 My.Settings.Space = "Model"
                                 My.Settings.MS = True
                                 My.Settings.Save()
-                                BlockPlotUtilities.PlotBlockSheet(Top, left, right, Bescale, 0, 0, 0, "Extents")
+                                BlockPlotUtilities.PlotBlockSheet(minX, minY, maxX, maxY, 0, 0, 0, "Extents")
                             End If
 
                             If My.Settings.PS Then
@@ -786,7 +786,7 @@ outofhere:
                                 My.Settings.Space = "Paper"
                                 My.Settings.PS = True
                                 My.Settings.Save()
-                                BlockPlotUtilities.PlotBlockSheet(Top, left, right, Bescale, 0, 0, 0, "Extents")
+                                BlockPlotUtilities.PlotBlockSheet(minX, minY, maxX, maxY, 0, 0, 0, "Extents")
                             End If
                             My.Settings.ErrorString = My.Settings.CurrentDrawing & "!" & My.Settings.currentblockname & "!" & My.Settings.BockOccurance & "Warning"
                             My.Settings.Save()
@@ -918,14 +918,14 @@ outofhere:
                             My.Settings.Save()
                         Next
                         If My.Settings.TotalBlockOccurance = 0 Then
-                            Dim Top As Double = 0D
-                            Dim left As Double = 0D
-                            Dim bottom As Double = 0D
-                            Dim right As Double = 0D
-                            Dim Bescale As Double = 0D
-                            Dim ix As Double = 0D
+                            Dim minX As Double = 0
+                            Dim minY As Double = 0
+                            Dim minZ As Double = 0
+                            Dim maxX As Double = 0
+                            Dim maxY As Double = 0
+                            Dim maxZ As Double = 0
 
-                            BlockPlotUtilities.GetDrawingExtents(Top, left, bottom, right, Bescale, ix)
+                            BlockPlotUtilities.GetDrawingExtents(minX, minY, minZ, maxX, maxY, maxZ)
 
                             Dim cBw As Double = My.Settings.BEWidth
                             Dim CBh As Double = My.Settings.BEHeight
@@ -940,7 +940,7 @@ outofhere:
                                 My.Settings.Space = "Model"
                                 My.Settings.MS = True
                                 My.Settings.Save()
-                                BlockPlotUtilities.PlotBlockSheet(Top, left, right, Bescale, 0, 0, 0, "Extents")
+                                BlockPlotUtilities.PlotBlockSheet(minX, minY, maxX, maxY, 0, 0, 0, "Extents")
                             End If
 
                             If My.Settings.PS Then
@@ -948,7 +948,7 @@ outofhere:
                                 My.Settings.Space = "Paper"
                                 My.Settings.PS = True
                                 My.Settings.Save()
-                                BlockPlotUtilities.PlotBlockSheet(Top, left, right, Bescale, 0, 0, 0, "Extents")
+                                BlockPlotUtilities.PlotBlockSheet(minX, minY, maxX, maxY, 0, 0, 0, "Extents")
                             End If
                             My.Settings.ErrorString = My.Settings.CurrentDrawing & "!" & My.Settings.currentblockname & "!" & My.Settings.BockOccurance & "Warning"
                             My.Settings.Save()
