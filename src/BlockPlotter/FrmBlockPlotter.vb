@@ -263,21 +263,17 @@ Namespace BlockPlotter
             PbGetDrawings.Visible = False
             ' Regenerate each model layout to set its 
             ' viewports to prepare for plotting. 
-            Dim acVarValue As Object = 0
             ' TILEMODE 0 switches to paper space. BACKGROUNDPLOT is set to 0 and then 1; 1 stays
             ' in force through the loop, and the end of the method sets it back to 0.
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", acVarValue)
-            Dim bgPlotValue As Object = 0
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bgPlotValue)
-            bgPlotValue = 1
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bgPlotValue)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", 0)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", 0)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", 1)
 
             'Create to drawing list (array)
             Dim Drawinglist As New ArrayList()
 
             Dim val As Integer
             Dim val2 As String
-            Dim rr As Integer
             ' The branch is chosen by whether any block is checked in ChkLiBlocks, not by the
             ' single or multiple radio buttons. Checks left in the list while single-block mode is
             ' selected still send the run down the multiple-block path.
@@ -385,8 +381,7 @@ Namespace BlockPlotter
                         ' DrawingCounter is the persisted resume position. It counts drawings
                         ' finished or failed since Print reset it, and Shown adds one to it to find
                         ' where to restart.
-                        rr = My.Settings.DrawingCounter
-                        My.Settings.DrawingCounter = rr + 1
+                        My.Settings.DrawingCounter += 1
                         My.Settings.Save()
 
                         LblDrawingCounter.Text = My.Settings.DrawingCounter
@@ -415,8 +410,7 @@ Namespace BlockPlotter
                         My.Settings.Save()
 
                         LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
-                        rr = My.Settings.DrawingCounter
-                        My.Settings.DrawingCounter = rr + 1
+                        My.Settings.DrawingCounter += 1
                         My.Settings.Save()
 
                     End Try
@@ -484,8 +478,7 @@ Namespace BlockPlotter
 
                             MsgBox(LstDrawings.Items.Item(val).Text & " cannot be loaded. Original error/warning is: " & AcadEx.Message)
                             tmr.Stop()
-                            rr = My.Settings.DrawingCounter
-                            My.Settings.DrawingCounter = rr + 1
+                            My.Settings.DrawingCounter += 1
                             My.Settings.Save()
                             Continue For
 
@@ -558,8 +551,7 @@ Namespace BlockPlotter
 
                         Drawinglist.Add(My.Settings.ErrorString)
 
-                        rr = My.Settings.DrawingCounter
-                        My.Settings.DrawingCounter = rr + 1
+                        My.Settings.DrawingCounter += 1
                         My.Settings.Save()
 
                         LblDrawingCounter.Text = My.Settings.DrawingCounter
@@ -602,10 +594,8 @@ Namespace BlockPlotter
             End If
 outofhere:
 
-            acVarValue = 1
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", acVarValue)
-            bgPlotValue = 0
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bgPlotValue)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", 1)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", 0)
 
             ' Crashed is cleared only here. Any exception that leaves the method before this
             ' point, such as a non-AutoCAD exception, leaves it True, and the next Shown treats
@@ -613,8 +603,7 @@ outofhere:
             My.Settings.Crashed = False
             My.Settings.Save()
 
-            Dim val5 As Integer = 1
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PSTYLEPOLICY", val5)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PSTYLEPOLICY", 1)
         End Sub
 
         ''' <summary>
@@ -708,19 +697,15 @@ outofhere:
             PbGetDrawings.Visible = False
             ' Regenerate each model layout to set its 
             ' viewports to prepare for plotting. 
-            Dim acVarValue As Object = 0
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", acVarValue)
-            Dim bgPlotValue As Object = 0
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bgPlotValue)
-            bgPlotValue = 1
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bgPlotValue)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", 0)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", 0)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", 1)
 
             'Create to drawing list (array)
             Dim Drawinglist As New ArrayList()
 
             Dim val As Integer
             Dim val2 As String
-            Dim rr As Integer
             If ChkLiBlocks.CheckedItems.Count = 0 Then
                 For val = 0 To LstDrawings.Items.Count - 1
                     Try
@@ -800,8 +785,7 @@ outofhere:
 
                         tmr.Stop()
                         ' Save the last number called on the list
-                        rr = My.Settings.DrawingCounter
-                        My.Settings.DrawingCounter = rr + 1
+                        My.Settings.DrawingCounter += 1
                         My.Settings.Save()
                         LblDrawingCounter.Text = My.Settings.DrawingCounter
 
@@ -831,8 +815,7 @@ outofhere:
                         My.Settings.Save()
 
                         LstDrawings.Columns(0).ListView.Items.Item(val).ToolTipText = My.Settings.ErrorString
-                        rr = My.Settings.DrawingCounter
-                        My.Settings.DrawingCounter = rr + 1
+                        My.Settings.DrawingCounter += 1
                         My.Settings.Save()
 
                     End Try
@@ -898,8 +881,7 @@ outofhere:
 
                             MsgBox(LstDrawings.Items.Item(val).Text & " cannot be loaded. Original error/warning is: " & AcadEx.Message)
                             tmr.Stop()
-                            rr = My.Settings.DrawingCounter
-                            My.Settings.DrawingCounter = rr + 1
+                            My.Settings.DrawingCounter += 1
                             My.Settings.Save()
                             Continue For
 
@@ -962,8 +944,7 @@ outofhere:
                         tmr.Stop()
                         ' Save the last number called on the list
 
-                        rr = My.Settings.DrawingCounter
-                        My.Settings.DrawingCounter = rr + 1
+                        My.Settings.DrawingCounter += 1
                         My.Settings.Save()
                         LblDrawingCounter.Text = My.Settings.DrawingCounter
 
@@ -1020,10 +1001,8 @@ outofhere:
             objWriterNoWS.Write("The end:")
             objWriterNoWS.Close()
 
-            acVarValue = 1
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", acVarValue)
-            bgPlotValue = 0
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bgPlotValue)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("TILEMODE", 1)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", 0)
 
             My.Settings.Crashed = False
             My.Settings.Save()
@@ -1163,20 +1142,16 @@ outofhere:
 
                 End If
 
-                Dim val5 As Integer = 1
-                Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PSTYLEPOLICY", val5)
+                Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PSTYLEPOLICY", 1)
 
             End If
 
         End Sub
         Private Sub PrintNow_Click(sender As Object, e As EventArgs) Handles CmdPlot.Click
 
-            Dim oldVal As Integer
-
             ' PSTYLEPOLICY is set to 0 before Print. Print sets it back to 1 only when the licence
             ' check passes, so after a failed check it stays 0.
-            oldVal = 0
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PSTYLEPOLICY", oldVal)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("PSTYLEPOLICY", 0)
 
             Print()
 
@@ -1257,8 +1232,6 @@ outofhere:
                     CmdPlot.Enabled = True
                 End If
                 CboPaperSize.Items.Clear()
-                Dim m_objDocPrint As System.Drawing.Printing.PrintDocument = New System.Drawing.Printing.PrintDocument
-                m_objDocPrint = Nothing
             Catch AcadEx As Autodesk.AutoCAD.Runtime.Exception
 
                 MsgBox("Could not get the settings for any plotter Hardware. You may need to re-  you default plotter hardware. Original Error " & AcadEx.Message)
@@ -1372,7 +1345,6 @@ outofhere:
             Try
 
 
-                selected = New ListView.SelectedListViewItemCollection(LstDrawings)
                 selected = LstDrawings.SelectedItems
                 For Each item In selected
                     LstDrawings.Items.Remove(item)
@@ -1441,7 +1413,6 @@ outofhere:
         ''' </summary>
         Public Function CollectBlockNames(btrId As ObjectId) As Integer
             Dim docLock As DocumentLock = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
-            Dim count As Integer = 0
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Autodesk.AutoCAD.DatabaseServices.Database = doc.Database
             Dim ed As Autodesk.AutoCAD.EditorInput.Editor = doc.Editor
@@ -1470,7 +1441,7 @@ outofhere:
             Catch AcadEx As Autodesk.AutoCAD.Runtime.Exception
             End Try
             docLock.Dispose()
-            Return count
+            Return 0
         End Function
 
         Private Sub PlotStyles_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CboPlotStyles.SelectedIndexChanged
@@ -1632,9 +1603,7 @@ foundme:
                 ' points at the drawing that was in progress. Adding one starts the resume after
                 ' that drawing. For example, with rows 0 to 3 done and a crash in row 4, the
                 ' counter goes from 4 to 5 and row 4 is not retried.
-                Dim rr As Integer
-                rr = My.Settings.DrawingCounter
-                My.Settings.DrawingCounter = rr + 1
+                My.Settings.DrawingCounter += 1
                 My.Settings.Save()
 
                 Dim FileName As String = "SelectedDrawings"

@@ -59,7 +59,6 @@ Module BlockPlotUtilities
     Public Function EraseBlockReferences(ByVal blockId As ObjectId, ByVal blockName As String)
 
 
-        Dim flag As Integer = 0
         With DocumentManager.MdiActiveDocument
             Dim db As Database = .Database
             Dim ed As Editor = .Editor
@@ -90,7 +89,7 @@ Module BlockPlotUtilities
 
         End With
 
-        Return flag
+        Return 0
     End Function
 
 
@@ -139,7 +138,6 @@ Module BlockPlotUtilities
     Public Function CountBlockOccurrences(ByVal blockId As ObjectId, ByVal blockname As String) As Integer
 
         Dim docLock As DocumentLock = DocumentManager.MdiActiveDocument.LockDocument()
-        Dim flag As Integer = 0
         With DocumentManager.MdiActiveDocument
             Dim db As Database = .Database
             Dim ed As Editor = .Editor
@@ -227,7 +225,7 @@ Module BlockPlotUtilities
             End Try
         End With
         docLock.Dispose()
-        Return flag
+        Return 0
     End Function
 
     ''' <summary>
