@@ -114,7 +114,7 @@ Namespace BlockPlotter
                                 dt.Add(sFile)
                             Else
                                 LstDrawings.Items.Add(sFile)
-                                PbGetDrawings.Maximum = System.Linq.Enumerable.Count(Of String)(AllFiles) - 1
+                                PbGetDrawings.Maximum = AllFiles.Count - 1
                                 PbGetDrawings.Step = 1
                                 PbGetDrawings.PerformStep()
                                 PbGetDrawings.Update()
@@ -125,7 +125,7 @@ Namespace BlockPlotter
                                 Me.Refresh()
                             End If
                         Next
-                        My.Settings.TotalDrawingCount = System.Linq.Enumerable.Count(Of String)(AllFiles)
+                        My.Settings.TotalDrawingCount = AllFiles.Count
                         My.Settings.Save()
                     Catch AcadEx As System.Exception When TypeOf AcadEx Is IOException OrElse TypeOf AcadEx Is UnauthorizedAccessException
                         MsgBox("Failed to find directory: " & AcadEx.Message)
@@ -143,12 +143,12 @@ Namespace BlockPlotter
             If dt.Count > 0 Then
                 Dim ErrorString As String
                 ErrorString = Nothing
-                ' o is zero-based, so the first entry reads Drawing 0. Chr(13) separates the
+                ' o is zero-based, so the first entry reads Drawing 0. vbCr separates the
                 ' entries.
                 For o = 0 To dt.Count - 1
-                    ErrorString = ErrorString & "Drawing " & o & " - " & dt(o) & " is titleless." + Chr(13)
+                    ErrorString = ErrorString & "Drawing " & o & " - " & dt(o) & " is titleless." + vbCr
                 Next
-                MsgBox("You are attempting to aprint drawings that don't have title blocks. These are listed below " & Chr(13) & ErrorString, MsgBoxStyle.Information)
+                MsgBox("You are attempting to aprint drawings that don't have title blocks. These are listed below " & vbCr & ErrorString, MsgBoxStyle.Information)
             End If
             ' This runs even when the dialog was cancelled, rewriting SelectedDrawings.xml from
             ' the current list.
@@ -1010,7 +1010,7 @@ outofhere:
             ' Every process named DWGEXPORT is killed, whether or not this form started it.
             ' ProcessName has no .exe suffix.
             For Each p As Process In Process.GetProcesses()
-                If p.ProcessName.ToString = "DWGEXPORT" Then
+                If p.ProcessName = "DWGEXPORT" Then
 
                     p.Kill()
 
@@ -1575,7 +1575,7 @@ outofhere:
 
                     ' ProcessName has no .exe suffix. If DWGEXPORT is found, the prompt below is
                     ' skipped.
-                    If p.ProcessName.ToString() = "DWGEXPORT" Then
+                    If p.ProcessName = "DWGEXPORT" Then
                         GoTo foundme
 
                     End If
@@ -1674,7 +1674,7 @@ finished:
 
                 ' Asks once per DWGEXPORT process, and answering No stops asking about the rest.
                 For Each p As Process In Process.GetProcesses()
-                    If p.ProcessName.ToString = "DWGEXPORT" Then
+                    If p.ProcessName = "DWGEXPORT" Then
                         Dim result As DialogResult = MessageBox.Show("are you sure?", "Continue", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2)
                         If (result = DialogResult.Yes) Then
                             p.Kill()
@@ -1707,8 +1707,8 @@ finished:
         ''' </summary>
         Private Sub chkMS_CheckedChanged(sender As Object, e As EventArgs) Handles ChkMS.CheckedChanged
             If ChkMS.Checked = False And ChkPS.Checked = False Then
-                MsgBox("You must choose either Model Space or Paper Space.  " & Chr(13) & _
-                    "Model Space will keep the model without requiring of a rotation.  " & Chr(13) & _
+                MsgBox("You must choose either Model Space or Paper Space.  " & vbCr & _
+                    "Model Space will keep the model without requiring of a rotation.  " & vbCr & _
                     "Paper Space will keep the model at an angle, rotated to the extents.")
                 ' One of them must be checked.
                 ChkMS.Checked = True
@@ -1743,8 +1743,8 @@ finished:
         ''' </summary>
         Private Sub chkPS_CheckedChanged(sender As Object, e As EventArgs) Handles ChkPS.CheckedChanged
             If ChkMS.Checked = False And ChkPS.Checked = False Then
-                MsgBox("You must choose either Model Space or Paper Space.  " & Chr(13) & _
-                    "Model Space will keep the model without requiring of a rotation.  " & Chr(13) & _
+                MsgBox("You must choose either Model Space or Paper Space.  " & vbCr & _
+                    "Model Space will keep the model without requiring of a rotation.  " & vbCr & _
                     "Paper Space will keep the model at an angle, rotated to the extents.")
                 ' One of them must be checked.
                 ChkPS.Checked = True
@@ -1839,7 +1839,7 @@ finished:
                 End Try
 
                 MsgBox("We've now collected information on the layers the extents of block found within the file. " _
-                & Chr(13) & "This file will be saved and used to fix in place the task to select all the layers (below)" _
+                & vbCr & "This file will be saved and used to fix in place the task to select all the layers (below)" _
                 & " to move on to whether to lock all the layers.")
             End If
 

@@ -184,7 +184,7 @@ Module BlockPlotUtilities
                                     ' gets 1. TotalBlockOccurance mirrors it, so PlotBlockSheet
                                     ' sees it above 0 on this path.
                                     My.Settings.BockOccurance = My.Settings.BockOccurance + 1
-                                    My.Settings.TotalBlockOccurance = CInt(My.Settings.BockOccurance)
+                                    My.Settings.TotalBlockOccurance = My.Settings.BockOccurance
                                     My.Settings.Save()
 
                                     Dim insertx = blkO.Position.X
