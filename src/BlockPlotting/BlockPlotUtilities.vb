@@ -36,17 +36,17 @@ Module BlockPlotUtilities
         ' when a pass throws.
         Using docLock As DocumentLock = DocumentManager.MdiActiveDocument.LockDocument
             Dim ed As Editor = DocumentManager.MdiActiveDocument.Editor
-            Dim btrSpace, btrModelSpace As ObjectId
+            Dim btrPaperSpace, btrModelSpace As ObjectId
             Using tr As Transaction = db.TransactionManager.StartTransaction()  'open transaction on the database.
                 Dim table As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                 btrModelSpace = table.Item(BlockTableRecord.ModelSpace)
-                btrSpace = table.Item(BlockTableRecord.PaperSpace)
+                btrPaperSpace = table.Item(BlockTableRecord.PaperSpace)
                 tr.Commit()
             End Using
             ' Each space is erased in its own transaction, so model-space erasures stay committed
             ' even if the paper-space pass fails.
             EraseBlockReferences(btrModelSpace, BlockName)
-            EraseBlockReferences(btrSpace, BlockName)
+            EraseBlockReferences(btrPaperSpace, BlockName)
 
         End Using
 
@@ -103,13 +103,13 @@ Module BlockPlotUtilities
             Dim db As Database = .Database
             Dim ed As Editor = .Editor
 
-            Dim btrSpace, btrModelSpace As ObjectId
+            Dim btrPaperSpace, btrModelSpace As ObjectId
 
             Using tr As Transaction = db.TransactionManager.StartTransaction() 'open transaction on the database.
 
                 Dim table As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                 btrModelSpace = table.Item(BlockTableRecord.ModelSpace)
-                btrSpace = table.Item(BlockTableRecord.PaperSpace)
+                btrPaperSpace = table.Item(BlockTableRecord.PaperSpace)
                 tr.Commit()
             End Using
             If (My.Settings.MS) Then
@@ -119,13 +119,13 @@ Module BlockPlotUtilities
                 ' output file name from My.Settings.Space.
                 My.Settings.Space = StringTable.LoadString38()
                 My.Settings.Save()
-                CountBlockOccurrences(btrModelSpace, BlockName)
+                PlotBlockOccurrences(btrModelSpace, BlockName)
             End If
             If (My.Settings.PS) Then
                 SetSystemVariable(StringTable.LoadString37(), 0)
                 My.Settings.Space = StringTable.LoadString40()
                 My.Settings.Save()
-                CountBlockOccurrences(btrSpace, BlockName)
+                PlotBlockOccurrences(btrPaperSpace, BlockName)
             End If
         End With
 
@@ -135,7 +135,7 @@ Module BlockPlotUtilities
     ''' Plots every reference of blockname found directly in the given record. Unlike the erase
     ''' path, the name match here is exact and case-sensitive.
     ''' </summary>
-    Public Function CountBlockOccurrences(ByVal blockId As ObjectId, ByVal blockname As String) As Integer
+    Public Function PlotBlockOccurrences(ByVal blockId As ObjectId, ByVal blockname As String) As Integer
 
         Dim docLock As DocumentLock = DocumentManager.MdiActiveDocument.LockDocument()
         With DocumentManager.MdiActiveDocument
@@ -439,7 +439,7 @@ Module BlockPlotUtilities
                 Dim plotWindow As Extents2d = New Extents2d(CDbl(minX), CDbl(minY), CDbl(maxX), CDbl(maxY))
 
                 ' TotalBlockOccurance is 0 only when no reference has been counted. Coming from
-                ' CountBlockOccurrences it is at least 1, so the window branches below decide the
+                ' PlotBlockOccurrences it is at least 1, so the window branches below decide the
                 ' plot type.
                 If My.Settings.TotalBlockOccurance = 0 Then
                     acPlSetVdr.SetPlotWindowArea(acPlSet, plotWindow)
