@@ -63,29 +63,29 @@ Namespace BlockPlotter
         ''' which sorts ascending. The folder is saved as TemplatePath, and the Yes/No answer is
         ''' saved as CommencePrinting before scanning.
         ''' </summary>
-        Private Sub dtDialog(sender As Object, e As EventArgs) Handles CmdBrowse.Click
+        Private Sub CmdBrowse_Click(sender As Object, e As EventArgs) Handles CmdBrowse.Click
             PbGetDrawings.Visible = True
             Dim stream As Stream = Nothing
-            Dim MyOpenFileDialog As New FolderBrowserDialog()
-            MyOpenFileDialog.SelectedPath = My.Settings.TemplatePath
+            Dim MyFolderDialog As New FolderBrowserDialog()
+            MyFolderDialog.SelectedPath = My.Settings.TemplatePath
             Dim dts As New ArrayList()
             Dim dt As New ArrayList()
             Dim StartNow As Boolean = False
 
-            If (MyOpenFileDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
+            If (MyFolderDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
                 Try
-                    Dim strFileName As String
+                    Dim strFolderPath As String
                     Dim ValStartCount As Integer
 
-                    strFileName = MyOpenFileDialog.SelectedPath
+                    strFolderPath = MyFolderDialog.SelectedPath
                     ValStartCount = LstDrawings.Items.Count
-                    My.Settings.TemplatePath = strFileName
+                    My.Settings.TemplatePath = strFolderPath
                     My.Settings.Save()
-                    TxtFolderPath.Text = strFileName
+                    TxtFolderPath.Text = strFolderPath
 
                     Try
                         Dim AllFiles() As String
-                        AllFiles = IO.Directory.GetFiles(MyOpenFileDialog.SelectedPath, "*.dwg", SearchOption.AllDirectories)
+                        AllFiles = IO.Directory.GetFiles(MyFolderDialog.SelectedPath, "*.dwg", SearchOption.AllDirectories)
                         ' Rows already listed are kept, so choosing a second folder appends to the
                         ' list, and the count shown includes the earlier rows.
                         Dim NonScannedFileCount As Integer = AllFiles.Count + LstDrawings.Items.Count
@@ -104,12 +104,11 @@ Namespace BlockPlotter
                         End If
                         For Each sFile In AllFiles
                             ' Drawings whose file names contain the marker are listed separately.
-                            Dim result As String = sFile.Substring(0, sFile.LastIndexOf(IO.Path.DirectorySeparatorChar))
-                            Dim FILEOUT As String = sFile.Replace(sFile, result)
+                            Dim sFolder As String = sFile.Substring(0, sFile.LastIndexOf(IO.Path.DirectorySeparatorChar))
                             ' For example, C:\Jobs\A\X_DG_TITLE_BLOCK.dwg becomes
                             ' None\X_DG_TITLE_BLOCKNone, so only the file name, not the folder
                             ' path, is tested for the marker.
-                            Dim TestFile = sFile.Replace(FILEOUT, "None").Replace(".dwg", "None").Replace(".DWG", "None")
+                            Dim TestFile = sFile.Replace(sFolder, "None").Replace(".dwg", "None").Replace(".DWG", "None")
                             If (TestFile.Contains("DG_TITLE_BLOCK")) Then
                                 dt.Add(sFile)
                             Else
@@ -221,15 +220,15 @@ Namespace BlockPlotter
             Using docLock
                 Dim trans As Autodesk.AutoCAD.DatabaseServices.Transaction = dbDoc.TransactionManager.StartTransaction()
                 Using trans
-                    Dim tabTrans As Autodesk.AutoCAD.DatabaseServices.LayerTable
-                    tabTrans = dbDoc.LayerTableId.GetObject(OpenMode.ForWrite)
-                    Dim btrTrans As Autodesk.AutoCAD.DatabaseServices.LayerTableRecord
-                    Dim st As SymbolTableEnumerator = tabTrans.GetEnumerator()
+                    Dim layerTable As Autodesk.AutoCAD.DatabaseServices.LayerTable
+                    layerTable = dbDoc.LayerTableId.GetObject(OpenMode.ForWrite)
+                    Dim layerRecord As Autodesk.AutoCAD.DatabaseServices.LayerTableRecord
+                    Dim st As SymbolTableEnumerator = layerTable.GetEnumerator()
                     While st.MoveNext = True
-                        btrTrans = st.Current.GetObject(OpenMode.ForWrite)
-                        btrTrans = trans.GetObject(tabTrans.Item(btrTrans.Name), OpenMode.ForWrite)
-                        tabTrans.UpgradeOpen()
-                        btrTrans.IsLocked = False
+                        layerRecord = st.Current.GetObject(OpenMode.ForWrite)
+                        layerRecord = trans.GetObject(layerTable.Item(layerRecord.Name), OpenMode.ForWrite)
+                        layerTable.UpgradeOpen()
+                        layerRecord.IsLocked = False
                     End While
                     trans.Commit()
                 End Using
@@ -273,7 +272,7 @@ Namespace BlockPlotter
             Dim Drawinglist As New ArrayList()
 
             Dim val As Integer
-            Dim val2 As String
+            Dim LastPlottedFileName As String
             ' The branch is chosen by whether any block is checked in ChkLiBlocks, not by the
             ' single or multiple radio buttons. Checks left in the list while single-block mode is
             ' selected still send the run down the multiple-block path.
@@ -423,15 +422,15 @@ Namespace BlockPlotter
                     objWriter.WriteLine(" ")
                     objWriter.Close()
 
-                    val2 = "LastPlotted"
+                    LastPlottedFileName = "LastPlotted"
                     ' LastPlotted.xml is overwritten on every row and holds only the latest
                     ' CurrentDrawing!DrawingCounter, e.g. C:\Dwg\A.dwg!3.
-                    Dim xmlWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & val2 & ".xml", Nothing)
+                    Dim xmlWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & LastPlottedFileName & ".xml", Nothing)
                     xmlWriter.WriteStartDocument(True)
                     xmlWriter.Formatting = Formatting.Indented
                     xmlWriter.Indentation = 2
                     ' Header
-                    xmlWriter.WriteComment("User Settings for " & val2)
+                    xmlWriter.WriteComment("User Settings for " & LastPlottedFileName)
                     xmlWriter.WriteStartElement("DocumentElement")
                     xmlWriter.WriteStartElement("Blocks")
                     xmlWriter.WriteStartElement("FileName")
@@ -489,10 +488,10 @@ Namespace BlockPlotter
                         My.Settings.BockOccurance = 0
                         My.Settings.TotalBlockOccurance = 0
                         My.Settings.Save()
-                        For rrr = 0 To ChkLiBlocks.CheckedItems.Count - 1
-                            My.Settings.currentblockname = ChkLiBlocks.CheckedItems.Item(rrr).ToString
+                        For blockIndex = 0 To ChkLiBlocks.CheckedItems.Count - 1
+                            My.Settings.currentblockname = ChkLiBlocks.CheckedItems.Item(blockIndex).ToString
                             My.Settings.Save()
-                            BlockPlotUtilities.PlotBlockInAllSpaces(ChkLiBlocks.CheckedItems.Item(rrr).ToString)
+                            BlockPlotUtilities.PlotBlockInAllSpaces(ChkLiBlocks.CheckedItems.Item(blockIndex).ToString)
 
                             ' BockOccurance is reset once per drawing, not per block.
                             ' TotalBlockOccurance therefore ends up with its value after the last
@@ -571,13 +570,13 @@ Namespace BlockPlotter
                         objWriter.WriteLine(" ")
                         objWriter.Close()
 
-                        val2 = "LastPlotted"
-                        Dim xmlWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & val2 & ".xml", Nothing)
+                        LastPlottedFileName = "LastPlotted"
+                        Dim xmlWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & LastPlottedFileName & ".xml", Nothing)
                         xmlWriter.WriteStartDocument(True)
                         xmlWriter.Formatting = Formatting.Indented
                         xmlWriter.Indentation = 2
                         ' Header
-                        xmlWriter.WriteComment("User Settings for " & val2)
+                        xmlWriter.WriteComment("User Settings for " & LastPlottedFileName)
                         xmlWriter.WriteStartElement("DocumentElement")
                         xmlWriter.WriteStartElement("Blocks")
                         xmlWriter.WriteStartElement("FileName")
@@ -705,7 +704,7 @@ outofhere:
             Dim Drawinglist As New ArrayList()
 
             Dim val As Integer
-            Dim val2 As String
+            Dim LastPlottedFileName As String
             If ChkLiBlocks.CheckedItems.Count = 0 Then
                 For val = 0 To LstDrawings.Items.Count - 1
                     Try
@@ -826,13 +825,13 @@ outofhere:
                     errWriter.WriteLine(" ")
                     errWriter.Close()
 
-                    val2 = "LastPlotted"
-                    Dim xmlBlocksWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & val2 & ".xml", Nothing)
+                    LastPlottedFileName = "LastPlotted"
+                    Dim xmlBlocksWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & LastPlottedFileName & ".xml", Nothing)
                     xmlBlocksWriter.WriteStartDocument(True)
                     xmlBlocksWriter.Formatting = Formatting.Indented
                     xmlBlocksWriter.Indentation = 2
                     ' Header
-                    xmlBlocksWriter.WriteComment("User Settings for " & val2)
+                    xmlBlocksWriter.WriteComment("User Settings for " & LastPlottedFileName)
                     xmlBlocksWriter.WriteStartElement("DocumentElement")
                     xmlBlocksWriter.WriteStartElement("Blocks")
                     xmlBlocksWriter.WriteStartElement("FileName")
@@ -891,10 +890,10 @@ outofhere:
                         My.Settings.BockOccurance = 0
                         My.Settings.TotalBlockOccurance = 0
                         My.Settings.Save()
-                        For rrr = 0 To ChkLiBlocks.CheckedItems.Count - 1
-                            My.Settings.currentblockname = ChkLiBlocks.CheckedItems.Item(rrr).ToString
+                        For blockIndex = 0 To ChkLiBlocks.CheckedItems.Count - 1
+                            My.Settings.currentblockname = ChkLiBlocks.CheckedItems.Item(blockIndex).ToString
                             My.Settings.Save()
-                            BlockPlotUtilities.PlotBlockInAllSpaces(ChkLiBlocks.CheckedItems.Item(rrr).ToString)
+                            BlockPlotUtilities.PlotBlockInAllSpaces(ChkLiBlocks.CheckedItems.Item(blockIndex).ToString)
 
                             My.Settings.TotalBlockOccurance = My.Settings.BockOccurance
                             My.Settings.Save()
@@ -972,13 +971,13 @@ outofhere:
                         errWriter.WriteLine(" ")
                         errWriter.Close()
 
-                        val2 = "LastPlotted"
-                        Dim xmlBlocksWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & val2 & ".xml", Nothing)
+                        LastPlottedFileName = "LastPlotted"
+                        Dim xmlBlocksWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & LastPlottedFileName & ".xml", Nothing)
                         xmlBlocksWriter.WriteStartDocument(True)
                         xmlBlocksWriter.Formatting = Formatting.Indented
                         xmlBlocksWriter.Indentation = 2
                         ' Header
-                        xmlBlocksWriter.WriteComment("User Settings for " & val2)
+                        xmlBlocksWriter.WriteComment("User Settings for " & LastPlottedFileName)
                         xmlBlocksWriter.WriteStartElement("DocumentElement")
                         xmlBlocksWriter.WriteStartElement("Blocks")
                         xmlBlocksWriter.WriteStartElement("FileName")
@@ -1497,7 +1496,7 @@ outofhere:
             End If
 
         End Sub
-        Private Sub OptMutileBlocks_CheckedChanged(sender As Object, e As EventArgs) Handles OptPrtintMultipleBlocks.CheckedChanged
+        Private Sub OptPrtintMultipleBlocks_CheckedChanged(sender As Object, e As EventArgs) Handles OptPrtintMultipleBlocks.CheckedChanged
             If OptPrtintMultipleBlocks.Checked = True Then
 
                 ' Grey out the single block stuff.
@@ -1536,15 +1535,15 @@ outofhere:
             Try
 
 
-                Dim uncraashFileName As String = "Questions"
-                Dim xmlWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & uncraashFileName & ".xml", Nothing)
+                Dim FileName As String = "Questions"
+                Dim xmlWriter As XmlTextWriter = New XmlTextWriter(GetAppPath() & "\Config\" & FileName & ".xml", Nothing)
                 xmlWriter.WriteStartDocument(True)
                 xmlWriter.Formatting = Formatting.Indented
                 xmlWriter.Indentation = 2
                 ' Header
-                xmlWriter.WriteComment("User Settings for " & uncraashFileName)
+                xmlWriter.WriteComment("User Settings for " & FileName)
                 xmlWriter.WriteStartElement("DocumentElement")
-                xmlWriter.WriteStartElement(uncraashFileName)
+                xmlWriter.WriteStartElement(FileName)
                 xmlWriter.WriteStartElement("Starting")
                 xmlWriter.WriteString(0)
                 xmlWriter.WriteEndElement()
@@ -1618,11 +1617,11 @@ foundme:
                 Dim y As Integer
                 y = My.Settings.DrawingCounter
                 Dim n As Integer = 0
-                Dim cundt As Integer
-                cundt = fnodes.Count
-                Dim incrmnt As Integer = 1
+                Dim nodeCount As Integer
+                nodeCount = fnodes.Count
+                Dim increment As Integer = 1
                 Try
-                    For n = 0 To cundt - 1
+                    For n = 0 To nodeCount - 1
 
 
                         If My.Settings.CancelPrint = False Then
@@ -1631,22 +1630,22 @@ foundme:
                             ' full saved list.
                             LstDrawings.Items.Clear()
 
-                            ' incrmnt is 1, so each pass puts exactly one drawing, the one at
+                            ' increment is 1, so each pass puts exactly one drawing, the one at
                             ' index y + n, into LstDrawings and hands it to actOnCrash. With y = 5
                             ' and 8 saved drawings, passes 0 to 2 run rows 5, 6 and 7, and pass 3
                             ' reaches i = 8 and leaves.
-                            Dim i As Integer = y + (n * incrmnt)
-                            Do While i <> y + ((n + 1) * incrmnt)
+                            Dim i As Integer = y + (n * increment)
+                            Do While i <> y + ((n + 1) * increment)
 
                                 ' The stop test is equality, so it ends the loop only when y
-                                ' starts at or below cundt. A larger y reaches Item past the end,
+                                ' starts at or below nodeCount. A larger y reaches Item past the end,
                                 ' which returns Nothing, and SelectSingleNode then throws
                                 ' NullReferenceException, which is not caught below.
-                                If i = cundt Then
+                                If i = nodeCount Then
                                     GoTo finished
                                 End If
-                                Dim filnme As String = fnodes.Item(i).SelectSingleNode("FileName").InnerText
-                                LstDrawings.Items.Add(filnme)
+                                Dim drawingFileName As String = fnodes.Item(i).SelectSingleNode("FileName").InnerText
+                                LstDrawings.Items.Add(drawingFileName)
                                 i = i + 1
 
                             Loop
@@ -1787,8 +1786,7 @@ finished:
             Dim stream As Stream = Nothing
             Dim openFileDialog As New OpenFileDialog()
 
-            Dim Path = My.Settings.DrawiingPath
-            openFileDialog.InitialDirectory = Path
+            openFileDialog.InitialDirectory = My.Settings.DrawiingPath
             openFileDialog.Filter = "dwg files (*.dwg)|*.dwg|All files (*.*)|*.*"
             openFileDialog.FilterIndex = 2
             openFileDialog.RestoreDirectory = True
@@ -1814,10 +1812,6 @@ finished:
                 ' already in TxtDrawingPath. The block list is replaced on every pick.
                 ChkLiBlocks.Items.Clear()
                 TxtBlockName.Enabled = False
-
-                Dim dtrand As New Random()
-                Dim intRand As Integer = dtrand.Next
-                Dim VarLine As String = "LoadFile - " & DateTime.Today & "!" & intRand
                 Try
                     OpenADrawingFile(TxtDrawingPath.Text)
                     getBlock()
