@@ -4,7 +4,7 @@ Imports BlockPlotter
 Imports Localization
 
 ''' <summary>
-''' J9-J12, J14: Plot Now, the batch run behind the licence check, cancel, the watchdog, resume
+''' Plot Now, the batch run behind the licence check, cancel, the watchdog, resume
 ''' and saving.
 ''' </summary>
 Public Class PlotTests

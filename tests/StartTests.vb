@@ -2,7 +2,7 @@ Imports BlockPlotting
 Imports Localization
 
 ''' <summary>
-''' J1 and J2: the host loads the add-in and runs BPLT.
+''' The host loads the add-in and runs BPLT.
 ''' </summary>
 Public Class StartTests
     Private ReadOnly addIn As String = GetType(BlockPlotter.StartAcad).Assembly.Location

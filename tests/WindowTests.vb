@@ -1,7 +1,7 @@
 Imports BlockPlotter
 
 ''' <summary>
-''' J3-J8, J13: the window's settings, options, drawing list and block list.
+''' The window's settings, options, drawing list and block list.
 ''' </summary>
 Public Class WindowTests
     <Fact>
