@@ -68,7 +68,6 @@ Namespace BlockPlotter
             Dim stream As Stream = Nothing
             Dim MyFolderDialog As New FolderBrowserDialog()
             MyFolderDialog.SelectedPath = My.Settings.TemplatePath
-            Dim dts As New ArrayList()
             Dim dt As New ArrayList()
             Dim StartNow As Boolean = False
 
@@ -1387,7 +1386,6 @@ outofhere:
             Try
                 Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
                 Dim db As Autodesk.AutoCAD.DatabaseServices.Database = doc.Database
-                Dim ed As Autodesk.AutoCAD.EditorInput.Editor = doc.Editor
                 Dim msId As ObjectId
                 Dim psId As ObjectId
                 Dim tr As Autodesk.AutoCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
@@ -1413,8 +1411,6 @@ outofhere:
         Public Function CollectBlockNames(btrId As ObjectId) As Integer
             Dim docLock As DocumentLock = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-            Dim db As Autodesk.AutoCAD.DatabaseServices.Database = doc.Database
-            Dim ed As Autodesk.AutoCAD.EditorInput.Editor = doc.Editor
             Try
                 Dim tr As Autodesk.AutoCAD.DatabaseServices.Transaction = doc.TransactionManager.StartTransaction()
                 Using tr

@@ -35,7 +35,6 @@ Module BlockPlotUtilities
         ' The lock is held across both erase passes and released when the Using block ends, also
         ' when a pass throws.
         Using docLock As DocumentLock = DocumentManager.MdiActiveDocument.LockDocument
-            Dim ed As Editor = DocumentManager.MdiActiveDocument.Editor
             Dim btrPaperSpace, btrModelSpace As ObjectId
             Using tr As Transaction = db.TransactionManager.StartTransaction()  'open transaction on the database.
                 Dim table As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
@@ -60,8 +59,6 @@ Module BlockPlotUtilities
 
 
         With DocumentManager.MdiActiveDocument
-            Dim db As Database = .Database
-            Dim ed As Editor = .Editor
             Using tr As Transaction = .TransactionManager.StartTransaction()
                 Dim acBlkTblRec As BlockTableRecord
                 acBlkTblRec = tr.GetObject(blockId, OpenMode.ForWrite)
@@ -101,7 +98,6 @@ Module BlockPlotUtilities
 
         With DocumentManager.MdiActiveDocument
             Dim db As Database = .Database
-            Dim ed As Editor = .Editor
 
             Dim btrPaperSpace, btrModelSpace As ObjectId
 
@@ -139,7 +135,6 @@ Module BlockPlotUtilities
 
         Dim docLock As DocumentLock = DocumentManager.MdiActiveDocument.LockDocument()
         With DocumentManager.MdiActiveDocument
-            Dim db As Database = .Database
             Dim ed As Editor = .Editor
             Dim acExt As Extents3d
             Dim ScaleX As Double
@@ -186,11 +181,6 @@ Module BlockPlotUtilities
                                     My.Settings.BockOccurance = My.Settings.BockOccurance + 1
                                     My.Settings.TotalBlockOccurance = My.Settings.BockOccurance
                                     My.Settings.Save()
-
-                                    Dim insertx = blkO.Position.X
-                                    Dim inserty = blkO.Position.Y
-                                    Dim insertz = blkO.Position.Z
-
 
                                     ' Example: extents (10,20)-(110,70) give a width of 100 and a
                                     ' height of 50. PlotBlockSheet then rotates the plot 270
@@ -422,8 +412,6 @@ Module BlockPlotUtilities
     ''' </summary>
     Public Sub PlotBlockSheet(ByVal minX As Object, ByVal minY As Object, ByVal maxX As Object, ByVal maxY As Object, ByVal scaleX As Object, ByVal scaleY As Object, ByVal scaleZ As Object, ByVal occurrence As Object)
         Dim doc As Document = DocumentManager.MdiActiveDocument
-        Dim db As Database = doc.Database
-        Dim ed As Editor = doc.Editor
         Dim docLock As DocumentLock = doc.LockDocument()
         Dim acDoc As Document = DocumentManager.MdiActiveDocument
         Dim acCurDb As Database = acDoc.Database
