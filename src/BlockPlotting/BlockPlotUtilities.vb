@@ -411,9 +411,8 @@ Module BlockPlotUtilities
     ''' unchanged.
     ''' </summary>
     Public Sub PlotBlockSheet(ByVal minX As Object, ByVal minY As Object, ByVal maxX As Object, ByVal maxY As Object, ByVal scaleX As Object, ByVal scaleY As Object, ByVal scaleZ As Object, ByVal occurrence As Object)
-        Dim doc As Document = DocumentManager.MdiActiveDocument
-        Dim docLock As DocumentLock = doc.LockDocument()
         Dim acDoc As Document = DocumentManager.MdiActiveDocument
+        Dim docLock As DocumentLock = acDoc.LockDocument()
         Dim acCurDb As Database = acDoc.Database
         Try
             Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
